@@ -1,0 +1,8 @@
+Namespace Controls
+
+Partial Public Class BattleTrackerControl
+    Inherits UserControl
+
+End Class
+
+End Namespace
