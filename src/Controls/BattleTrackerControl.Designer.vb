@@ -626,7 +626,6 @@ Partial Class BattleTrackerControl
         txtSaveLocation.ForeColor = Color.White
         txtSaveLocation.Location = New Point(0, 0)
         txtSaveLocation.Name = "txtSaveLocation"
-        txtSaveLocation.PlaceholderText = "Select a save folder"
         txtSaveLocation.ReadOnly = True
         txtSaveLocation.Size = New Size(775, 31)
         txtSaveLocation.TabIndex = 1
@@ -664,7 +663,6 @@ Partial Class BattleTrackerControl
         txtLinkMode.ForeColor = Color.White
         txtLinkMode.Location = New Point(0, 0)
         txtLinkMode.Name = "txtLinkMode"
-        txtLinkMode.PlaceholderText = "Select a save folder"
         txtLinkMode.ReadOnly = True
         txtLinkMode.Size = New Size(683, 31)
         txtLinkMode.TabIndex = 1

@@ -98,7 +98,7 @@ Partial Public Class StatisticsTrackerControl
         ' dropped and keys missing from the save are appended in FieldDefs order. For example,
         ' saved "b,x,a" with keys a,b,c gives b,a,c.
         Dim allKeys = HtmlStatsWriter.FieldDefs.Select(Function(f) f.Item1).ToList()
-        Dim savedOrder = My.Settings.StatsFieldOrder.Split(","c, StringSplitOptions.RemoveEmptyEntries).ToList()
+        Dim savedOrder = My.Settings.StatsFieldOrder.Split({","c}, StringSplitOptions.RemoveEmptyEntries).ToList()
         _fieldOrder = savedOrder.Where(Function(k) allKeys.Contains(k)).ToList()
         For Each k In allKeys
             If Not _fieldOrder.Contains(k) Then _fieldOrder.Add(k)
@@ -109,7 +109,7 @@ Partial Public Class StatisticsTrackerControl
         RebuildStatsPanelLayout()
 
         Dim visStr As String = My.Settings.StatsWidgetVisible
-        Dim visibleKeys As New HashSet(Of String)(visStr.Split(","c, StringSplitOptions.RemoveEmptyEntries), StringComparer.Ordinal)
+        Dim visibleKeys As New HashSet(Of String)(visStr.Split({","c}, StringSplitOptions.RemoveEmptyEntries), StringComparer.Ordinal)
         ' An empty saved list means every field is visible, so a save with every box unchecked
         ' reloads with every box checked.
         Dim showAll As Boolean = (visibleKeys.Count = 0)

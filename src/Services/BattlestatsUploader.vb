@@ -61,7 +61,7 @@ Namespace Services
                     Dim jsonContent = JsonConvert.SerializeObject(requestData)
                     Dim content = New StringContent(jsonContent, Encoding.UTF8, "application/json")
 
-                    Dim apiUrl = "https://stats-api.example/api/battle-data"
+                    Dim apiUrl = WotService.ResolveBaseUrl("https://stats-api.example") & "/api/battle-data"
                     ' .Result blocks the calling thread until the response arrives.
                     Dim response = client.PostAsync(apiUrl, content).Result
                     Dim responseContent = response.Content.ReadAsStringAsync().Result

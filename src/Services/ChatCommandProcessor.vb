@@ -35,7 +35,7 @@ Public Class ChatCommandProcessor
         ' The count of 2 keeps sound names with spaces whole, e.g. "!sound big boom" gives
         ' "!sound" and "big boom". Because text starts with "!", parts always has at least one
         ' entry.
-        Dim parts = text.Trim().Split(" "c, 2, StringSplitOptions.RemoveEmptyEntries)
+        Dim parts = text.Trim().Split({" "c}, 2, StringSplitOptions.RemoveEmptyEntries)
         Select Case parts(0).ToLowerInvariant()
             Case "!xp"
                 Await HandleXpCommand(channelId, displayName)

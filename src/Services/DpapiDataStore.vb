@@ -37,7 +37,7 @@ Friend Class DpapiDataStore
         Dim cipher = ProtectedData.Protect(UTF8.GetBytes(json), Nothing, DataProtectionScope.CurrentUser)
         ' Read, change, write back, so entries under other keys are kept.
         Dim map = ReadMap()
-        map(key) = Convert.ToBase64String(cipher)
+        map(key) = System.Convert.ToBase64String(cipher)
         WriteMap(map)
         Return Task.CompletedTask
     End Function
@@ -47,7 +47,7 @@ Friend Class DpapiDataStore
         ' A missing key returns Nothing, which the broker reads as no stored token.
         If Not map.ContainsKey(key) Then Return Task.FromResult(Of T)(Nothing)
         Try
-            Dim cipher = Convert.FromBase64String(map(key))
+            Dim cipher = System.Convert.FromBase64String(map(key))
             Dim plain = ProtectedData.Unprotect(cipher, Nothing, DataProtectionScope.CurrentUser)
             Dim json = UTF8.GetString(plain)
             Return Task.FromResult(JsonSerializer.Deserialize(Of T)(json))

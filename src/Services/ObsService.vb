@@ -797,7 +797,7 @@ Namespace Services
             ' Names are compared case-insensitively, so "wotstream_ladder" matches
             ' "WotStream_Ladder".
             Dim result As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
-            For Each input In inputs
+            For Each input As JToken In inputs
                 Dim n = input("inputName")?.ToString()
                 If n IsNot Nothing Then result.Add(n)
             Next

@@ -29,7 +29,7 @@ End Class
 
 Public Class WotAuthService
 
-    Private Const BaseUrl As String = "https://api.streamauth.example"
+    Private ReadOnly BaseUrl As String = WotService.ResolveBaseUrl("https://api.streamauth.example")
     ''' <summary>
     ''' One client is reused for the login request and every poll.
     ''' </summary>
@@ -96,7 +96,7 @@ Public Class WotAuthService
                 Dim json = Await resp.Content.ReadAsStringAsync()
                 Dim result = JsonConvert.DeserializeObject(Of Dictionary(Of String, Object))(json)
                 ' A missing status counts as pending.
-                Dim status = CStr(result.GetValueOrDefault("status", "pending"))
+                Dim status = CStr(If(result.ContainsKey("status"), result("status"), "pending"))
 
                 If status = "ready" Then
                     ' A missing field throws, and the general catch below turns that into another

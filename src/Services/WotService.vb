@@ -6,7 +6,7 @@ Imports WotStreamPlus.Models
 
 Namespace Services
     Public Class WotService
-        ''' <summary>Always routes to the central backend.</summary>
+        ''' <summary>The central backend, used unless My.Settings.ServerBaseUrl names another.</summary>
         Friend Const ApiBaseUrl As String = "https://api.streamservice.example"
 
         Private Shared _baseUrl As String = ApiBaseUrl
@@ -32,9 +32,14 @@ Namespace Services
         ''' When authToken is null/empty, the service stays unconfigured until the user logs in.
         ''' </summary>
         Public Shared Sub Configure(Optional authToken As String = Nothing)
-            _baseUrl = ApiBaseUrl
+            _baseUrl = ResolveBaseUrl(ApiBaseUrl)
             _authToken = If(authToken, String.Empty)
         End Sub
+
+        ''' <summary>My.Settings.ServerBaseUrl when it is set, else the given default host.</summary>
+        Friend Shared Function ResolveBaseUrl(defaultUrl As String) As String
+            Return If(String.IsNullOrWhiteSpace(My.Settings.ServerBaseUrl), defaultUrl, My.Settings.ServerBaseUrl.TrimEnd("/"c))
+        End Function
 
         Public Shared ReadOnly Property IsConfigured As Boolean
             Get
