@@ -100,6 +100,7 @@ Partial Friend Class MainForm
         tabOnslaught.Text = My.Resources.Strings.Tab_Onslaught
         tabLadder.Text = My.Resources.Strings.Tab_Ladder
         tabVersus.Text = My.Resources.Strings.Tab_Versus
+        tabYouTube.Text = My.Resources.Strings.Tab_YouTube
         tabSettings.Text = My.Resources.Strings.Tab_Settings
         trayShowItem.Text = My.Resources.Strings.Tray_Show
         trayExitItem.Text = My.Resources.Strings.Tray_Exit
@@ -108,6 +109,7 @@ Partial Friend Class MainForm
         ' Update control UIs
         ladderControl.ApplyLocalizedText()
         versusControl.ApplyLocalizedText()
+        youTubeControl.ApplyLocalizedText()
     End Sub
 
     Private Sub MainForm_Resize(sender As Object, e As EventArgs)
