@@ -78,14 +78,47 @@ Friend Module TestSupport
         Throw New ArgumentException("No field " & name & " in " & owner.GetType().Name)
     End Function
 
+    ''' <summary>
+    ''' Mono's WindowsFormsSynchronizationContext posts through one control made on the first thread
+    ''' that used it, so after the first test's thread ends an Await in the program's forms would never
+    ''' resume. Each test thread gets a context that posts to a control of its own instead.
+    ''' </summary>
+    Private NotInheritable Class TestThreadContext
+        Inherits SynchronizationContext
+        Private ReadOnly _control As Control
+
+        Public Sub New(control As Control)
+            _control = control
+        End Sub
+
+        Public Overrides Sub Post(d As SendOrPostCallback, state As Object)
+            _control.BeginInvoke(d, New Object() {state})
+        End Sub
+
+        Public Overrides Sub Send(d As SendOrPostCallback, state As Object)
+            _control.Invoke(d, New Object() {state})
+        End Sub
+
+        Public Overrides Function CreateCopy() As SynchronizationContext
+            Return Me
+        End Function
+    End Class
+
     ''' <summary>Runs a test body on an STA thread, as Windows Forms needs, and rethrows its failure.</summary>
     Public Sub RunSta(body As Action)
         Dim failure As Exception = Nothing
         Dim t As New Thread(Sub()
+                                WindowsFormsSynchronizationContext.AutoInstall = False
+                                Dim marshal As New Control()
+                                marshal.CreateControl()
+                                Dim unused = marshal.Handle
+                                SynchronizationContext.SetSynchronizationContext(New TestThreadContext(marshal))
                                 Try
                                     body()
                                 Catch ex As Exception
                                     failure = ex
+                                Finally
+                                    marshal.Dispose()
                                 End Try
                             End Sub)
         t.SetApartmentState(ApartmentState.STA)

@@ -18,6 +18,8 @@ Namespace Services
         Private _password As String = ""
         Private _ws As ClientWebSocket
         Private _cts As Threading.CancellationTokenSource
+        ' A websocket takes one send at a time, and the pushes send several requests together.
+        Private ReadOnly _sendLock As New Threading.SemaphoreSlim(1, 1)
 
         ' In-flight requests: requestId -> TaskCompletionSource<JObject>
         Private ReadOnly _pending As New ConcurrentDictionary(Of String, TaskCompletionSource(Of JObject))
@@ -830,7 +832,12 @@ Namespace Services
         Private Async Function SendRawAsync(ByVal json As String) As Task
             Dim bytes = Encoding.UTF8.GetBytes(json)
             ' Each message is sent as a single text frame, with endOfMessage set to True.
-            Await _ws.SendAsync(New ArraySegment(Of Byte)(bytes), WebSocketMessageType.Text, True, _cts.Token)
+            Await _sendLock.WaitAsync()
+            Try
+                Await _ws.SendAsync(New ArraySegment(Of Byte)(bytes), WebSocketMessageType.Text, True, _cts.Token)
+            Finally
+                _sendLock.Release()
+            End Try
         End Function
 
     End Class

@@ -6,6 +6,7 @@ Module Program
     Sub Main(args As String())
         Dim opts = Options.Parse(args)
         ' Each stand-in adds its own start line here.
+        If opts.GetPort("obs-port") > 0 Then ObsStandIn.Start(opts.GetPort("obs-port"), opts.GetValue("obs-password", ""), opts.GetValue("obs-media") = "true")
         Console.WriteLine("ready")
         Thread.Sleep(Timeout.Infinite)
     End Sub
