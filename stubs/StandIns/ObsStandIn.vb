@@ -87,8 +87,9 @@ Public Class ObsStandIn
     Private Async Function ServeAsync(ctx As HttpListenerContext) As Task
         Dim salt = NewToken()
         Dim challenge = NewToken()
+        Dim ws As WebSocket = Nothing
         Try
-            Dim ws = (Await ctx.AcceptWebSocketAsync(Nothing)).WebSocket
+            ws = (Await ctx.AcceptWebSocketAsync(Nothing)).WebSocket
             Dim hello As New JsonObject From {{"obsWebSocketVersion", "5.5.0"}, {"rpcVersion", 1}}
             If _password <> "" Then hello("authentication") = New JsonObject From {{"challenge", challenge}, {"salt", salt}}
             Await SendAsync(ws, 0, hello)
@@ -100,7 +101,7 @@ Public Class ObsStandIn
                 Dim op = msg("op")?.GetValue(Of Integer)()
                 Dim d = TryCast(msg("d"), JsonObject)
                 If Not identified Then
-                    If op <> 1 OrElse d Is Nothing Then
+                    If op.GetValueOrDefault(-1) <> 1 OrElse d Is Nothing Then
                         Log($"op {op} before Identify: closing (4007 NotIdentified)")
                         Await ws.CloseAsync(CType(4007, WebSocketCloseStatus), "Not identified.", CancellationToken.None)
                         Exit While
@@ -119,6 +120,9 @@ Public Class ObsStandIn
                     Log($"op {op} ignored")
                 End If
             End While
+        Catch ex As System.Text.Json.JsonException
+            Log("a message that is not JSON: closing (4002 MessageDecodeError)")
+            ws.CloseAsync(CType(4002, WebSocketCloseStatus), "Message decode error.", CancellationToken.None).Wait(1000)
         Catch ex As Exception When TypeOf ex Is WebSocketException OrElse TypeOf ex Is HttpListenerException
             ' The client went away without a close.
         End Try
