@@ -127,8 +127,14 @@ Friend Module TestSupport
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
-    ''' <summary>Settings back to their defaults, pointing the backend at a closed local port.</summary>
+    ''' <summary>
+    ''' Settings back to their defaults, pointing the backend at a closed local port, and no files
+    ''' (saved setups, widgets) left in the data folder by an earlier test.
+    ''' </summary>
     Public Sub ResetSettings()
+        For Each f In Directory.GetFiles(Services.AppPaths.WritableDir)
+            File.Delete(f)
+        Next
         My.Settings.Reset()
         My.Settings.ServerBaseUrl = "http://127.0.0.1:9"
     End Sub
