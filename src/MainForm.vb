@@ -52,6 +52,7 @@ Partial Friend Class MainForm
         If showOnslaught Then tabMain.TabPages.Add(tabOnslaught)
         If plan.GetComponent("ladder").Enabled Then tabMain.TabPages.Add(tabLadder)
         If plan.GetComponent("versus").Enabled Then tabMain.TabPages.Add(tabVersus)
+        If plan.GetComponent("youtube").Enabled Then tabMain.TabPages.Add(tabYouTube)
         tabMain.TabPages.Add(tabSettings)
         tabMain.TabPages.Add(tabAbout)
         tabMain.ResumeLayout()
