@@ -62,7 +62,12 @@ Public Class WotAuthService
         Dim state = loginData("state")
 
         ' Step 2 - open browser for user
-        Process.Start(New ProcessStartInfo(loginUrl) With {.UseShellExecute = True})
+        Try
+            Process.Start(New ProcessStartInfo(loginUrl) With {.UseShellExecute = True})
+        Catch ex As ComponentModel.Win32Exception
+            ' Mono cannot shell-open a URL; there xdg-open hands it to the user's browser.
+            Process.Start("xdg-open", """" & loginUrl & """")
+        End Try
 
         ' Step 3 - poll
         Return Await PollForResultAsync(state, ct, timeoutSeconds)
