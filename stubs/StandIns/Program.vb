@@ -6,6 +6,7 @@ Module Program
     Sub Main(args As String())
         Dim opts = Options.Parse(args)
         ' Each stand-in adds its own start line here.
+        BackendStandIn.Start(opts)
         Console.WriteLine("ready")
         Thread.Sleep(Timeout.Infinite)
     End Sub
