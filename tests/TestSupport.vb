@@ -78,19 +78,37 @@ Friend Module TestSupport
         Throw New ArgumentException("No field " & name & " in " & owner.GetType().Name)
     End Function
 
-    ''' <summary>Runs a test body on an STA thread, as Windows Forms needs, and rethrows its failure.</summary>
-    Public Sub RunSta(body As Action)
-        Dim failure As Exception = Nothing
+    ''' <summary>Work for the one STA thread of the run: Mono binds its Windows Forms synchronization
+    ''' context, to which every Await on a form returns, to the first thread that makes a control.</summary>
+    Private ReadOnly UiWork As New Concurrent.BlockingCollection(Of Action)
+    Private ReadOnly UiThread As Thread = StartUiThread()
+
+    Private Function StartUiThread() As Thread
         Dim t As New Thread(Sub()
-                                Try
-                                    body()
-                                Catch ex As Exception
-                                    failure = ex
-                                End Try
-                            End Sub)
+                                For Each work In UiWork.GetConsumingEnumerable()
+                                    work()
+                                Next
+                            End Sub) With {.IsBackground = True}
         t.SetApartmentState(ApartmentState.STA)
         t.Start()
-        t.Join()
+        Return t
+    End Function
+
+    ''' <summary>Runs a test body on the STA thread, as Windows Forms needs, and rethrows its failure.</summary>
+    Public Sub RunSta(body As Action)
+        Dim failure As Exception = Nothing
+        Using done As New ManualResetEventSlim()
+            UiWork.Add(Sub()
+                           Try
+                               body()
+                           Catch ex As Exception
+                               failure = ex
+                           Finally
+                               done.Set()
+                           End Try
+                       End Sub)
+            done.Wait()
+        End Using
         If failure IsNot Nothing Then Throw New Exception(failure.Message, failure)
     End Sub
 
