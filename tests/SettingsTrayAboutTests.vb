@@ -61,25 +61,6 @@ Public Class SettingsTrayAboutTests
         XCloseDisplay(d)
     End Sub
 
-    ''' <summary>
-    ''' Stands in for explorer.exe: a program that writes its arguments to the given file.
-    ''' </summary>
-    Private Shared Sub WriteExplorer(dir As String, logFile As String)
-        Dim asm = AppDomain.CurrentDomain.DefineDynamicAssembly(New Reflection.AssemblyName("explorer"), Reflection.Emit.AssemblyBuilderAccess.Save, dir)
-        Dim type = asm.DefineDynamicModule("explorer", "explorer.exe").DefineType("Explorer", Reflection.TypeAttributes.Public)
-        Dim main = type.DefineMethod("Main", Reflection.MethodAttributes.Public Or Reflection.MethodAttributes.Static, GetType(Void), {GetType(String())})
-        Dim il = main.GetILGenerator()
-        il.Emit(Reflection.Emit.OpCodes.Ldstr, logFile)
-        il.Emit(Reflection.Emit.OpCodes.Ldstr, " ")
-        il.Emit(Reflection.Emit.OpCodes.Ldarg_0)
-        il.Emit(Reflection.Emit.OpCodes.Call, GetType(String).GetMethod("Join", {GetType(String), GetType(String())}))
-        il.Emit(Reflection.Emit.OpCodes.Call, GetType(File).GetMethod("WriteAllText", {GetType(String), GetType(String)}))
-        il.Emit(Reflection.Emit.OpCodes.Ret)
-        type.CreateType()
-        asm.SetEntryPoint(main, Reflection.Emit.PEFileKinds.ConsoleApplication)
-        asm.Save("explorer.exe")
-    End Sub
-
     ''' <summary>The main window, shown, on the given tab.</summary>
     Private Shared Function ShowMain(tab As String) As MainForm
         Dim main As New MainForm()
@@ -192,9 +173,13 @@ Public Class SettingsTrayAboutTests
 
     <Fact>
     Public Sub AboutShowsVersionAndTextsAndLinksStartExplorer()
-        Dim explorerDir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
-        Dim calls = Path.Combine(explorerDir, "calls.txt")
-        WriteExplorer(explorerDir, calls)
+        ' The explorer.exe stand-in on PATH hands the URL to xdg-open, whose browser here writes it down.
+        Dim dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
+        Dim calls = Path.Combine(dir, "calls.txt")
+        Dim browser = Path.Combine(dir, "browser")
+        File.WriteAllText(browser, "#!/bin/sh" & vbLf & "echo ""$1"" >> '" & calls & "'" & vbLf)
+        Process.Start("chmod", "+x """ & browser & """").WaitForExit()
+        Dim stubs = Path.GetFullPath(Path.Combine(AppContext.BaseDirectory, "..", "..", "..", "..", "stubs"))
         RunSta(Sub()
                    ResetSettings()
                    Using main = ShowMain("tabAbout")
@@ -210,16 +195,17 @@ Public Class SettingsTrayAboutTests
                                        Invoke(link, {New LinkLabelLinkClickedEventArgs(link.Links(0))})
                        ' Without explorer.exe the start fails, and the click does nothing.
                        click()
-                       ' Mono looks for the program in the working folder first, and runs an .exe there with itself.
-                       Dim folder = Environment.CurrentDirectory
+                       Dim oldPath = Environment.GetEnvironmentVariable("PATH")
                        Try
-                           Environment.CurrentDirectory = explorerDir
+                           Environment.SetEnvironmentVariable("PATH", stubs & ":" & oldPath)
+                           Environment.SetEnvironmentVariable("BROWSER", browser)
                            click()
+                           Assert.True(PumpUntil(Function() File.Exists(calls)))
                        Finally
-                           Environment.CurrentDirectory = folder
+                           Environment.SetEnvironmentVariable("PATH", oldPath)
+                           Environment.SetEnvironmentVariable("BROWSER", Nothing)
                        End Try
-                       Assert.True(PumpUntil(Function() File.Exists(calls)))
-                       Assert.Equal("https://wotstream.example/releases", File.ReadAllText(calls))
+                       Assert.Equal("https://wotstream.example/releases", File.ReadAllText(calls).Trim())
                    End Using
                End Sub)
     End Sub
