@@ -9,7 +9,6 @@ Public Class LadderTests
     Public Sub TabClimbsFromASquadBattleWritesTheWidgetAndKeepsItsSetup()
         RunSta(Sub()
                    ResetSettings()
-                   File.Delete(Path.Combine(AppPaths.WritableDir, "ladder-config.json"))
                    Dim game = NewGameFolder()
                    WriteBattle(game, 1, SquadBattle("Ensk", 1,
                        ("Alpha", "11", Vehicle(800, 0, 1, team:=1)),

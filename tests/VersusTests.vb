@@ -10,7 +10,6 @@ Public Class VersusTests
     Public Sub TabScoresARoundEndsTheBestOfAndKeepsItsSetup()
         RunSta(Sub()
                    ResetSettings()
-                   File.Delete(Path.Combine(AppPaths.WritableDir, "versus-config.json"))
                    Dim game = NewGameFolder()
                    WriteBattle(game, 1, SquadBattle("Mines", 1,
                        ("Alpha", "11", Vehicle(900, 0, 3, team:=1)),
