@@ -4,6 +4,8 @@
 # writes ServerBaseUrl into the program's user.config (its other settings are kept), puts stubs/
 # first on PATH (explorer.exe) with BROWSER=stubs/browser behind xdg-open, and starts the program.
 # Needs a display (DISPLAY). Arguments are handed to the program. BACKEND_PORT overrides 5080.
+# The YouTube Data API stand-in listens on YOUTUBE_PORT (5090) and the program is sent there by
+# YOUTUBE_API_URL; YOUTUBE_CLIENT_ID, when given, is written into user.config as YouTubeClientId.
 set -euo pipefail
 cd "$(dirname "$0")/.."
 root=$PWD
@@ -14,9 +16,14 @@ mkdir -p "$state_dir"
 standin_args=(--backend-port "$backend_port" --backend-state "$state_dir/backend.json")
 # OBS Studio: Settings host 127.0.0.1, port 4455 (or OBS_PORT), password x (or OBS_PASSWORD).
 standin_args+=(--obs-port "${OBS_PORT:-4455}" --obs-password "${OBS_PASSWORD:-x}" --obs-media)
+# YouTube: one live broadcast of the signed-in channel with its chat (README, "Stand-ins").
+youtube_port=${YOUTUBE_PORT:-5090}
+standin_args+=(--youtube-port "$youtube_port" --youtube-video wsLiveVideo1 --youtube-chat wsLiveChat1
+               --youtube-likes 42 --youtube-viewers 17 --youtube-poll-ms 2000)
 
 dotnet build src -nologo -v q
 dotnet build stubs/StandIns -nologo -v q
+dotnet build stubs/YouTubeSignIn -nologo -v q
 
 log=$(mktemp)
 dotnet stubs/StandIns/bin/Debug/net10.0/StandIns.dll "${standin_args[@]}" > >(tee "$log") 2>&1 &
@@ -33,7 +40,6 @@ exe=$root/src/bin/Debug/net48/WotStreamPlus.exe
 hash=$(printf 'file://%s' "${exe// /%20}" | sha1sum | cut -d' ' -f1)
 dir=${XDG_DATA_HOME:-$HOME/.local/share}/WotStreamPlus/WotStreamPlus.exe_Url_$hash
 config=$dir/user.config
-setting="  <setting name=\"ServerBaseUrl\" serializeAs=\"String\">\n    <value>http://127.0.0.1:$backend_port</value>\n  </setting>"
 mkdir -p "$dir"
 if [ ! -f "$config" ]; then
   cat > "$config" <<'XML'
@@ -49,12 +55,22 @@ if [ ! -f "$config" ]; then
 </configuration>
 XML
 fi
-if grep -q '<setting name="ServerBaseUrl"' "$config"; then
-  sed -i "/<setting name=\"ServerBaseUrl\"/,/<\/setting>/c\\$setting" "$config"
-else
-  sed -i "s#</WotStreamPlus.My.MySettings>#$setting\n</WotStreamPlus.My.MySettings>#" "$config"
-fi
+write_setting() { # $1 = name, $2 = value
+  local setting="  <setting name=\"$1\" serializeAs=\"String\">\n    <value>$2</value>\n  </setting>"
+  if grep -q "<setting name=\"$1\"" "$config"; then
+    sed -i "/<setting name=\"$1\"/,/<\/setting>/c\\$setting" "$config"
+  else
+    sed -i "s#</WotStreamPlus.My.MySettings>#$setting\n</WotStreamPlus.My.MySettings>#" "$config"
+  fi
+}
+write_setting ServerBaseUrl "http://127.0.0.1:$backend_port"
 echo "ServerBaseUrl http://127.0.0.1:$backend_port written to $config"
 
+if [ -n "${YOUTUBE_CLIENT_ID:-}" ]; then
+  write_setting YouTubeClientId "$YOUTUBE_CLIENT_ID"
+  echo "YouTubeClientId $YOUTUBE_CLIENT_ID written to $config"
+fi
+
 export PATH="$root/stubs:$PATH" BROWSER="$root/stubs/browser" MONO_IOMAP=all
+export YOUTUBE_API_URL="http://127.0.0.1:$youtube_port/youtube/v3/"
 mono "$exe" "$@"

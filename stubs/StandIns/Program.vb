@@ -8,6 +8,7 @@ Module Program
         ' Each stand-in adds its own start line here.
         BackendStandIn.Start(opts)
         If opts.GetPort("obs-port") > 0 Then ObsStandIn.Start(opts.GetPort("obs-port"), opts.GetValue("obs-password", ""), opts.GetValue("obs-media") = "true")
+        YouTubeStandIn.Start(opts)
         Console.WriteLine("ready")
         Thread.Sleep(Timeout.Infinite)
     End Sub
