@@ -70,12 +70,9 @@ Public Class YouTubeTests
         Find(Of Threading.Timer)(Find(Of YouTubeLiveService)(tab, "_live"), "_timer").Change(0, 10000)
     End Sub
 
-    ''' <summary>True when, a request under way having ended, the stand-in was asked nothing more for this long.</summary>
-    Private Shared Function StaysQuiet(standIn As StandInProcess, what As String, ms As Integer) As Boolean
-        PumpUntil(Function() False, 300)
-        Dim before = Printed(standIn, what)
-        PumpUntil(Function() False, ms)
-        Return Printed(standIn, what) = before
+    ''' <summary>Whether the chat service's polling loop has ended.</summary>
+    Private Shared Function ChatPollingEnded(tab As YouTubeControl) As Boolean
+        Return Find(Of Task)(Find(Of YouTubeChatService)(tab, "_chat"), "_pollingTask").IsCompleted
     End Function
 
     <Fact>
@@ -129,7 +126,7 @@ Public Class YouTubeTests
                        Control("end")
                        PollLiveNow(tab)
                        Expect(standIns, Function() Find(Of Label)(tab, "lblStreamTitle").Text = WotStreamPlus.My.Resources.Strings.YouTube_NoStream)
-                       Assert.True(StaysQuiet(standIns, "GET /youtube/v3/liveChat/messages", 1000))
+                       Expect(standIns, Function() ChatPollingEnded(tab))
                    End Using
                End Sub)
     End Sub
@@ -145,8 +142,9 @@ Public Class YouTubeTests
                        Control("quota", New JObject From {{"exceeded", True}})
                        PollLiveNow(tab)
                        Expect(standIns, Function() Find(Of Label)(tab, "lblStatus").Text = WotStreamPlus.My.Resources.Strings.YouTube_QuotaExceeded)
-                       Expect(standIns, Function() Printed(standIns, "-> 403 refused: quota exceeded") >= 2)
-                       Assert.True(StaysQuiet(standIns, "GET /youtube/v3/", 1000))
+                       ' Both the chat and the live polling end.
+                       Expect(standIns, Function() ChatPollingEnded(tab))
+                       Expect(standIns, Function() Find(Of Threading.Timer)(Find(Of YouTubeLiveService)(tab, "_live"), "_timer") Is Nothing)
                    End Using
                End Sub)
     End Sub
