@@ -1,6 +1,10 @@
 Imports System.Threading
 Imports Newtonsoft.Json.Linq
 
+' One test at a time: under Mono, two threads that first read the configuration files at once (the
+' settings, and System.Net at the first HTTP request) can make either read fail.
+<Assembly: CollectionBehavior(DisableTestParallelization:=True)>
+
 ''' <summary>Shared helpers: a game folder made for the run, battle_stats files, and UI pumping.</summary>
 Friend Module TestSupport
 
