@@ -62,7 +62,7 @@ Public Class BackendStandIn
         Dim standIn As New BackendStandIn(port, Integer.Parse(opts.GetValue("login-ttl", "600")), opts.GetValue("backend-state"))
         standIn._listener.Start()
         Console.WriteLine($"backend: listening on {standIn._base} (backend, sign-in and stats routes)")
-        Task.Run(AddressOf standIn.Serve)
+        Task.Run(Function() HttpStandIn.Serve(standIn._listener, AddressOf standIn.Handle))
     End Sub
 
     Private Sub New(port As Integer, loginTtlSeconds As Integer, statePath As String)
@@ -75,13 +75,6 @@ Public Class BackendStandIn
             Console.WriteLine($"backend: {_state.Tokens.Count} token(s) and {_state.Accounts.Count} account(s) read from {_statePath}")
         End If
     End Sub
-
-    Private Async Function Serve() As Task
-        While True
-            Dim ctx = Await _listener.GetContextAsync()
-            Dim unused = Task.Run(Sub() Handle(ctx))
-        End While
-    End Function
 
     Private Sub Handle(ctx As HttpListenerContext)
         Dim req = ctx.Request
@@ -103,12 +96,7 @@ Public Class BackendStandIn
             status = 400 : body = Json(New JsonObject From {{"error", ex.Message}}) : effect = "bad request: " & ex.Message
         End Try
         Console.WriteLine($"backend: {req.HttpMethod} {req.Url.PathAndQuery} -> {status} {effect}")
-        Dim bytes = Encoding.UTF8.GetBytes(body)
-        ctx.Response.StatusCode = status
-        ctx.Response.ContentType = If(body.StartsWith("<"), "text/html; charset=utf-8", "application/json")
-        ctx.Response.ContentLength64 = bytes.Length
-        ctx.Response.OutputStream.Write(bytes, 0, bytes.Length)
-        ctx.Response.Close()
+        HttpStandIn.Respond(ctx, status, body, If(body.StartsWith("<"), "text/html; charset=utf-8", "application/json"))
     End Sub
 
     Private Function Route(method As String, path As String, req As HttpListenerRequest, text As String) As (Status As Integer, Body As String, Effect As String)

@@ -44,3 +44,23 @@ Public Class Options
         Return Integer.Parse(GetValue(name, "0"))
     End Function
 End Class
+
+''' <summary>What the HTTP stand-ins share: their accept loop and the writing of an answer.</summary>
+Public Module HttpStandIn
+    ''' <summary>Hands each request to the stand-in's handler on a thread of its own.</summary>
+    Public Async Function Serve(listener As System.Net.HttpListener, handle As Action(Of System.Net.HttpListenerContext)) As Task
+        While True
+            Dim ctx = Await listener.GetContextAsync()
+            Dim unused = Task.Run(Sub() handle(ctx))
+        End While
+    End Function
+
+    Public Sub Respond(ctx As System.Net.HttpListenerContext, status As Integer, body As String, contentType As String)
+        Dim bytes = Text.Encoding.UTF8.GetBytes(body)
+        ctx.Response.StatusCode = status
+        ctx.Response.ContentType = contentType
+        ctx.Response.ContentLength64 = bytes.Length
+        ctx.Response.OutputStream.Write(bytes, 0, bytes.Length)
+        ctx.Response.Close()
+    End Sub
+End Module

@@ -57,19 +57,12 @@ Public Class YouTubeStandIn
         Console.WriteLine($"youtube: listening on http://127.0.0.1:{port}/youtube/v3/ (control routes under /control/); " &
                           $"{ChannelTitle} ({ChannelId}) live in video {standIn._videoId}, chat {standIn._chatId}, " &
                           $"{standIn._likes} likes, {standIn._viewers} viewers, chat polling every {standIn._pollMs} ms")
-        Task.Run(AddressOf standIn.Serve)
+        Task.Run(Function() HttpStandIn.Serve(standIn._listener, AddressOf standIn.Handle))
     End Sub
 
     Private Sub New(videoId As String, chatId As String, likes As Long, viewers As Long, pollMs As Integer)
         _videoId = videoId : _chatId = chatId : _likes = likes : _viewers = viewers : _pollMs = pollMs
     End Sub
-
-    Private Async Function Serve() As Task
-        While True
-            Dim ctx = Await _listener.GetContextAsync()
-            Dim unused = Task.Run(Sub() Handle(ctx))
-        End While
-    End Function
 
     Private Sub Handle(ctx As HttpListenerContext)
         Dim req = ctx.Request
@@ -91,12 +84,7 @@ Public Class YouTubeStandIn
             status = 400 : body = ApiError(400, "badRequest", ex.Message) : effect = "bad request: " & ex.Message
         End Try
         Console.WriteLine($"youtube: {req.HttpMethod} {req.Url.PathAndQuery} -> {status} {effect}")
-        Dim bytes = Encoding.UTF8.GetBytes(body.ToJsonString())
-        ctx.Response.StatusCode = status
-        ctx.Response.ContentType = "application/json; charset=UTF-8"
-        ctx.Response.ContentLength64 = bytes.Length
-        ctx.Response.OutputStream.Write(bytes, 0, bytes.Length)
-        ctx.Response.Close()
+        HttpStandIn.Respond(ctx, status, body.ToJsonString(), "application/json; charset=UTF-8")
     End Sub
 
     Private Function Route(req As HttpListenerRequest, path As String, text As String) As (Status As Integer, Body As JsonNode, Effect As String)
