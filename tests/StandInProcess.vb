@@ -43,6 +43,9 @@ Friend NotInheritable Class StandInProcess
     Public Sub Dispose() Implements IDisposable.Dispose
         Try
             If Not _process.HasExited Then _process.Kill()
+            ' Waits for the output readers too, so that no file handle of theirs is closed later,
+            ' when Mono may have given its number to another file.
+            _process.WaitForExit()
         Catch
         End Try
         _process.Dispose()
