@@ -1,6 +1,17 @@
 Partial Class MainForm
     Inherits System.Windows.Forms.Form
 
+    <System.Diagnostics.DebuggerNonUserCode()>
+    Protected Overrides Sub Dispose(disposing As Boolean)
+        Try
+            If disposing AndAlso components IsNot Nothing Then
+                components.Dispose()
+            End If
+        Finally
+            MyBase.Dispose(disposing)
+        End Try
+    End Sub
+
     Private components As System.ComponentModel.IContainer
 
     Private tabMain As System.Windows.Forms.TabControl
@@ -129,6 +140,9 @@ Partial Class MainForm
         '
         'notify
         '
+        ' Mono's NotifyIcon(IContainer) does not add the icon to the container, so it is added
+        ' here; the container disposes it with the form (Dispose above).
+        Me.components.Add(Me.notify)
         Me.notify.ContextMenuStrip = Me.trayMenu
         Me.notify.Icon = System.Drawing.SystemIcons.Application
         Me.notify.Text = "WotStreamPlus"

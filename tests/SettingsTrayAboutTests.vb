@@ -172,6 +172,26 @@ Public Class SettingsTrayAboutTests
     End Sub
 
     <Fact>
+    Public Sub ClosingTheWindowAfterTheTrayIconShowedDisposesTheIcon()
+        RunSta(Sub()
+                   ResetSettings()
+                   My.Settings.MinimizeToTray = True
+                   Dim main = ShowMain("tabStatistics")
+                   Dim notify = Find(Of NotifyIcon)(main, "notify")
+                   Dim disposed = False
+                   AddHandler notify.Disposed, Sub() disposed = True
+                   WindowManagerMinimises(main, True)
+                   Assert.True(PumpUntil(Function() notify.Visible))
+                   Find(Of ToolStripMenuItem)(main, "trayShowItem").PerformClick()
+                   WindowManagerMinimises(main, False)
+                   Application.DoEvents()
+                   ' The window's own close, not the tray's Exit: the form's container disposes the icon.
+                   main.Close()
+                   Assert.True(PumpUntil(Function() disposed AndAlso main.IsDisposed))
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub AboutShowsVersionAndTextsAndLinksStartExplorer()
         ' The explorer.exe stand-in on PATH hands the URL to xdg-open, whose browser here writes it down.
         Dim dir = Directory.CreateDirectory(Path.Combine(Path.GetTempPath(), Guid.NewGuid().ToString("N"))).FullName
