@@ -85,6 +85,21 @@ Public Class ObsTests
     End Sub
 
     <Fact>
+    Public Sub AutoConnectStatusSetAtStartStaysWhenSettingsLoads()
+        RunSta(Sub()
+                   ResetSettings()
+                   My.Settings.ObsAutoConnect = True
+                   Dim port = StandInProcess.FreePort()
+                   Using obs As New StandInProcess("--obs-port", port.ToString()), main = OpenMain(port)
+                       Expect(obs, Function() Find(Of ObsService)(main, "_obs").IsConnected, "auto-connect")
+                       ' The Settings control loads only now, after the start set its status.
+                       Dim settings = ShowTab(Of SettingsControl)(main, "tabSettings", "settingsControl")
+                       Assert.Equal("Connected", Find(Of Label)(settings, "lblObsStatus").Text)
+                   End Using
+               End Sub)
+    End Sub
+
+    <Fact>
     Public Sub StatisticsTabCreatesTheTextSourcesAndSetsThemAsBattlesArrive()
         RunSta(Sub()
                    ResetSettings()

@@ -125,6 +125,8 @@ Public Class SettingsTrayAboutTests
                        ' A port of zero shows 4455; an interval outside 1 to 8 hours shows 4 h.
                        Assert.Equal(4455D, Find(Of NumericUpDown)(s, "numObsPort").Value)
                        Assert.Equal("4 h", s.cmbExpiryInterval.Text)
+                       ' Nothing at start set an OBS status, so it reads not connected.
+                       Assert.Equal(My.Resources.Strings.Obs_Status_Disconnected, Find(Of Label)(s, "lblObsStatus").Text)
 
                        ' Each help button opens a dialog with its text; the timer closes it.
                        AddHandler closer.Tick, Sub()

@@ -21,7 +21,10 @@ Partial Public Class SettingsControl
         AddHandler btnHelpObs.Click, AddressOf BtnHelpObs_Click
     End Sub
 
+    Private _obsStatus As String
+
     Public Sub SetObsStatus(message As String)
+        _obsStatus = message
         lblObsStatus.Text = message
     End Sub
 
@@ -30,8 +33,8 @@ Partial Public Class SettingsControl
     End Sub
 
     Friend Sub SettingsControl_Load(sender As Object, e As EventArgs)
-        ' Rereads resource strings for the culture current at load time. This also resets the OBS
-        ' status text to disconnected, overwriting any earlier SetObsStatus call.
+        ' Rereads resource strings for the culture current at load time. An OBS status set earlier
+        ' through SetObsStatus is kept; without one the status reads disconnected.
         ApplyLocalizedText()
         cmbLanguage.Items.Clear()
         cmbLanguage.Items.Add("en - English")
@@ -71,7 +74,7 @@ Partial Public Class SettingsControl
         lblObsPassword.Text = My.Resources.Strings.Obs_Password
         chkObsAuto.Text = My.Resources.Strings.Obs_AutoConnect
         btnObsConnect.Text = My.Resources.Strings.Obs_Connect
-        lblObsStatus.Text = My.Resources.Strings.Obs_Status_Disconnected
+        lblObsStatus.Text = If(_obsStatus, My.Resources.Strings.Obs_Status_Disconnected)
         btnSave.Text = My.Resources.Strings.Save
     End Sub
 
