@@ -103,18 +103,33 @@ Public Class VersusTests
     End Sub
 
     <Fact>
+    Public Sub OneVersusOneWinRuleCreditsEachSideWithItsOwnResult()
+        Dim cfg As New VersusConfig With {
+            .Mode = VersusMode.PlayerVsPlayer, .BestOfN = 9,
+            .SideAPlayers = New List(Of String) From {"Alice_T"},
+            .SideBPlayers = New List(Of String) From {"Carl_P"},
+            .Rules = New List(Of VersusRule) From {Rule(VersusField.BattleWin)}}
+        ' Whichever side's vehicle is listed last, the side on the winning team gets the win.
+        Assert.Equal({"SideA 1/0 1:0", "SideB 0/1 1:1"},
+                     Play(cfg,
+                          SquadBattle("Himmelsdorf", 1, ("Alice_T", "11", Vehicle(1000, 0, 1, team:=1)), ("Carl_P", "12", Vehicle(1000, 0, 1, team:=2))),
+                          SquadBattle("Ensk", 2, ("Carl_P", "12", Vehicle(1000, 0, 1, team:=2)), ("Alice_T", "11", Vehicle(1000, 0, 1, team:=1)))))
+    End Sub
+
+    <Fact>
     Public Sub TeamsAddUpInPointsModeAndTheMajorityEndsTheMatch()
         Dim cfg As New VersusConfig With {
             .Mode = VersusMode.TeamVsTeam, .BestOfN = 3, .UsePoints = True, .KillMultiplier = 100, .WinMultiplier = 1000,
             .SideAPlayers = New List(Of String) From {"Alpha", "Charlie"},
             .SideBPlayers = New List(Of String) From {"Bravo", "Delta"},
             .Rules = New List(Of VersusRule) From {Rule(VersusField.Kills)}}
-        ' The win is read from the last named vehicle, here side A's, on the winning team 1.
+        ' Each side has its own players' result: side A's team 1 won, though the losing side B's
+        ' vehicles are listed last in the file.
         Dim battle = Function() SquadBattle("Ensk", 1,
-            ("Bravo", "12", Vehicle(1500, 0, 0, team:=2, credits:=30000, repair:=40000)),
-            ("Delta", "14", Vehicle(600, 0, 1, team:=2)),
             ("Alpha", "11", Vehicle(1000, 100, 2, team:=1, credits:=20000, repair:=5000)),
-            ("Charlie", "13", Vehicle(500, 0, 1, team:=1, credits:=10000)))
+            ("Charlie", "13", Vehicle(500, 0, 1, team:=1, credits:=10000)),
+            ("Bravo", "12", Vehicle(1500, 0, 0, team:=2, credits:=30000, repair:=40000)),
+            ("Delta", "14", Vehicle(600, 0, 1, team:=2)))
         ' Points: damage + assistance + credits + net credits + kills * 100 + win * 1000.
         ' A: 1500 + 100 + 30000 + 25000 + 300 + 1000; B: 2100 + 0 + 30000 + 0 + 100 + 0.
         ' Two wins of a best of 3 end the match.

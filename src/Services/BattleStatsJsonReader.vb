@@ -272,6 +272,7 @@ Public Class BattleStatsJsonReader
         Dim common As JObject = TryCast(result("common"), JObject)
         If common IsNot Nothing Then
             Dim commonWinner As Integer = CInt(If(common("winnerTeam"), 0))
+            data.WinnerTeam = commonWinner
             ' A team of 0 never counts as a win. Without a common section, Win keeps its default.
             data.Win = If(winnerTeam <> 0 AndAlso winnerTeam = commonWinner, 1, 0)
         End If

@@ -114,6 +114,11 @@ Namespace Services
         Public Property Win As Integer
 
         ''' <summary>
+        ''' The battle's winning team (common.winnerTeam), read in squad mode; 0 when not known.
+        ''' </summary>
+        Public Property WinnerTeam As Integer
+
+        ''' <summary>
         ''' Game map name where this battle was fought.
         ''' </summary>
         Public Property Map As String = "Unknown"

@@ -126,12 +126,10 @@ Public Class VersusProcessor
         For Each kvp In battle.Detailed
             Dim p = kvp.Value
             If Not foundA AndAlso _sideASet.Contains(p.Name) Then
-                sideA.Accumulate(p, battle.Win)
+                sideA.Accumulate(p, PlayerWin(battle, p))
                 foundA = True
             ElseIf Not foundB AndAlso _sideBSet.Contains(p.Name) Then
-                ' Side B gets the complement of the battle's win value, so with a 0/1 value it
-                ' gets 1 when side A gets 0.
-                sideB.Accumulate(p, 1 - battle.Win)
+                sideB.Accumulate(p, PlayerWin(battle, p))
                 foundB = True
             End If
             If foundA AndAlso foundB Then Exit For
@@ -145,12 +143,20 @@ Public Class VersusProcessor
         For Each kvp In battle.Detailed
             Dim p = kvp.Value
             If _sideASet.Contains(p.Name) Then
-                sideA.Accumulate(p, battle.Win)
+                sideA.Accumulate(p, PlayerWin(battle, p))
             ElseIf _sideBSet.Contains(p.Name) Then
-                sideB.Accumulate(p, 1 - battle.Win)
+                sideB.Accumulate(p, PlayerWin(battle, p))
             End If
         Next
     End Sub
+
+    ''' <summary>
+    ''' Each side is credited with its own player's result: 1 when the player's team is the
+    ''' battle's winning team. A team of 0 never counts as a win.
+    ''' </summary>
+    Private Shared Function PlayerWin(battle As BattleData, p As BattlePlayerData) As Integer
+        Return If(p.Team <> 0 AndAlso p.Team = battle.WinnerTeam, 1, 0)
+    End Function
 
     ' ── Point-based comparison ─────────────────────────────────────────────────
 
