@@ -269,7 +269,8 @@ Public Class BackendTests
     Public Sub UploaderSendsTheBattleAndReportsAFailure()
         Reset()
         Dim log As New List(Of String)
-        Dim uploader As New BattleStatsUploader("", "battle.wotreplay", False, New List(Of String), False)
+        ' The stats server takes the battle only with a token it issued.
+        Dim uploader As New BattleStatsUploader(_backend.SignIn(), "battle.wotreplay", False, New List(Of String), False)
         AddHandler uploader.LogMessage, AddressOf log.Add
         uploader.UploadBattle(New BattleData With {.Map = "Himmelsdorf", .DamageDealt = 2345, .Kills = 3})
         Assert.Equal("Battle stats uploaded successfully", log.Last())

@@ -78,15 +78,15 @@ Public Class LadderTests
 
     <Fact>
     Public Sub RetriesDecideWhetherAFailedStairStaysOrStepsDown()
-        ' 999 is a floor, 0 steps down at once, 3 stays twice and steps down on the third failure,
-        ' no value never steps down.
+        ' 999 is a floor, 0 steps down at once, 3 stays three times and steps down on the fourth
+        ' failure, no value never steps down.
         Dim stairs = New List(Of LadderStair) From {
             Stair(1, 1000, 999), Stair(2, 2000, 0), Stair(3, 3000, 3, frags:=1), Stair(4, 4000, Nothing)}
         Assert.Equal({"Stay 1>1", "Up 1>2", "Down 2>1", "Up 1>2", "Up 2>3",
-                      "Stay 3>3", "Stay 3>3", "Down 3>2", "Up 2>3", "Stay 3>3", "Up 3>4",
+                      "Stay 3>3", "Stay 3>3", "Stay 3>3", "Down 3>2", "Up 2>3", "Stay 3>3", "Up 3>4",
                       "Stay 4>4", "Stay 4>4", "completed", "Up 4>-1"},
                      Climb(stairs, (500, 0), (1500, 0), (500, 0), (1500, 0), (2500, 0),
-                           (3500, 0), (100, 1), (100, 1), (2500, 0), (100, 1), (3000, 1),
+                           (3500, 0), (100, 1), (100, 1), (100, 1), (2500, 0), (100, 1), (3000, 1),
                            (0, 0), (0, 0), (4000, 0), (9000, 9)))
         ' The first stair cannot step down, whatever its retries.
         Assert.Equal({"Stay 1>1"}, Climb(New List(Of LadderStair) From {Stair(1, 1000, 0), Stair(2, 2000, 0)}, (500, 0)))

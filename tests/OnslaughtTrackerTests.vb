@@ -69,7 +69,7 @@ Public Class OnslaughtTrackerTests
         Dim log As New List(Of String)
         Dim raised As New List(Of (Rating As OnslaughtRating, Boost As Integer, Qual As Boolean))
         Using tracker As New OnslaughtTracker(New TrackerConfig With {
-                .WotInstallPath = game, .StartPoints = 1250, .Output = output,
+                .WotInstallPath = game, .StartPoints = 1250, .Output = output, .MaxRetries = 2,
                 .Template = Path.Combine(AppContext.BaseDirectory, "templates", "onslaught-template-obs.html")})
             AddHandler tracker.LogMessage, Sub(m) log.Add(m)
             AddHandler tracker.BattleProcessed, Sub(r, h, b, q) raised.Add((r, b, q))
@@ -83,7 +83,8 @@ Public Class OnslaughtTrackerTests
             Assert.Contains("'onslaught_update'", html)
             Assert.Equal(1, raised.Count)
 
-            WriteBattle(game, 1, OnslaughtBattle("Mines", 1250, -30, rank:=2, division:=1))
+            ' A name of date and time alone is read too.
+            WriteBattle(game, 1, OnslaughtBattle("Mines", 1250, -30, rank:=2, division:=1), suffixed:=False)
             WriteBattle(game, 2, New JObject From {{"bonus_type", 1}, {"map_name", "Ensk"}})
             WriteBattle(game, 3, OnslaughtBattle("Ensk", 1220, 40, rank:=2, division:=1))
             WriteBattle(game, 4, OnslaughtBattle("Erlenberg", 10050, 60, rank:=6, division:=0))
@@ -121,6 +122,16 @@ Public Class OnslaughtTrackerTests
             Assert.True(raised.Last().Qual)
             Assert.Equal({"Bronze", "Bronze", "Bronze", "Legend"}, raised.Take(4).Select(Function(r) r.Rating.RankName))
             Assert.Equal({0, -30, 10, 8860}, raised.Take(4).Select(Function(r) r.Boost))
+
+            ' A battle that waits for its data and is then removed is given up, and the next one is read.
+            Dim pending = WriteBattle(game, 6, New JObject From {{"bonus_type", 43}, {"map_name", "Ruinberg"}})
+            WriteBattle(game, 7, OnslaughtBattle("Lakeville", 1000, 20, rank:=2, division:=1))
+            tracker.ProcessOnce()
+            File.Delete(pending)
+            For i = 1 To 3
+                tracker.ProcessOnce()
+            Next
+            Assert.Equal(1020, raised.Last().Rating.Points)
         End Using
     End Sub
 End Class

@@ -79,7 +79,8 @@ Public Class ReplayReaderTests
                                            {"v2", New JArray(Vehicle(1000, 0, 2, team:=1, accountDbid:="12"))},
                                            {"v3", New JArray(Vehicle(5000, 0, 5, team:=1, accountDbid:="13"))}}},
             {"common", New JObject From {{"winnerTeam", 1}}}}
-        Dim path = WriteReplay({Engine(), New JArray(CObj(New JArray(result)))})
+        ' An extra block without results comes first.
+        Dim path = WriteReplay({Engine(), New JArray(CObj(New JArray(result)))}, rawBlock:="{""arenaUniqueID"": 42}")
         Dim uploader As New BattleStatsUploader("token", path, True, {"alpha", "Bravo"}, False)
         Assert.True(uploader.ValidateStats())
         Dim b = uploader.ExtractStats()
@@ -94,7 +95,8 @@ Public Class ReplayReaderTests
 
     <Fact>
     Public Sub OnslaughtReplayGivesPointsRankAndDivision()
-        Dim reader As New OnslaughtReplayReader(WriteReplay({Engine(), SoloResult()}), Nothing)
+        ' A block that does not parse comes before the one with the player's results.
+        Dim reader As New OnslaughtReplayReader(WriteReplay({Engine(), SoloResult()}, rawBlock:="{broken"), Nothing)
         Assert.True(reader.IsOnslaughtGame())
         Assert.True(reader.IsReplayStatsValid())
         Dim item = reader.ExtractBattleStats()

@@ -15,7 +15,8 @@ Public Class StatisticsTrackerTests
     Public Sub SoloBattlesGiveTotalsAveragesAndPoints()
         Dim game = NewGameFolder()
         WriteBattle(game, 1, SoloBattle("Himmelsdorf", 1, Vehicle(3000, 800, 2, team:=1, credits:=30000, repair:=12000)))
-        WriteBattle(game, 2, SoloBattle("Prokhorovka", 2, Vehicle(1000, 400, 1, team:=1, credits:=10000, repair:=12500)))
+        ' A name of date and time alone is read too.
+        WriteBattle(game, 2, SoloBattle("Prokhorovka", 2, Vehicle(1000, 400, 1, team:=1, credits:=10000, repair:=12500)), suffixed:=False)
         Using tracker = NewTracker(game)
             tracker.ProcessOnce()
             tracker.ProcessOnce()
@@ -68,6 +69,15 @@ Public Class StatisticsTrackerTests
             Assert.Equal(1000.0, members("12").AverageDamage)
             ' Member points: damage + kills * kill bonus + one point a win.
             Assert.Equal(1000 + 2 * 500 + 1, members("12").Points)
+
+            ' The personal section's credits replace all of that member's vehicle entries' credits.
+            Dim third = SquadBattle("Lakeville", 1, ("Alpha", "11", Vehicle(100, 0, 0, team:=1, credits:=10000)),
+                                    ("Bravo", "12", Vehicle(100, 0, 0, team:=1, credits:=3000)))
+            CType(third("result")("vehicles")("veh1"), Newtonsoft.Json.Linq.JArray).Add(Vehicle(100, 0, 0, team:=1, credits:=5000, accountDbid:="11"))
+            third("result")("personal") = New Newtonsoft.Json.Linq.JObject From {{"5001", Vehicle(0, 0, 0, team:=1, credits:=20000, accountDbid:="11")}}
+            WriteBattle(game, 3, third)
+            tracker.ProcessOnce()
+            Assert.Equal(20000.0 + 3000.0, tracker.GetCurrentStats().TotalCredits)
         End Using
     End Sub
 
@@ -83,6 +93,16 @@ Public Class StatisticsTrackerTests
             File.WriteAllText(path, SoloBattle("Ruinberg", 1, Vehicle(500, 0, 0, team:=1)).ToString())
             tracker.ProcessOnce()
             Assert.Equal(0, tracker.GetCurrentStats().BattleCount)
+
+            ' A pending file that is removed is given up the same way, and the next battle is read.
+            Dim pending = WriteBattle(game, 2, New Newtonsoft.Json.Linq.JObject From {{"map_name", "Mines"}})
+            WriteBattle(game, 3, SoloBattle("Lakeville", 1, Vehicle(700, 0, 0, team:=1)))
+            tracker.ProcessOnce()
+            File.Delete(pending)
+            For i = 1 To 3
+                tracker.ProcessOnce()
+            Next
+            Assert.Equal({"Lakeville"}, tracker.GetBattles().Select(Function(b) b.Map))
         End Using
     End Sub
 

@@ -15,9 +15,9 @@ Friend Module TestSupport
         Return dir
     End Function
 
-    ''' <summary>Writes a battle_stats file whose name carries a time minutesAhead from now.</summary>
-    Public Function WriteBattle(gameDir As String, minutesAhead As Integer, json As JObject) As String
-        Dim name = Date.Now.AddMinutes(minutesAhead).ToString("yyyyMMdd_HHmmss") & "_" & Guid.NewGuid().ToString("N").Substring(0, 6) & ".json"
+    ''' <summary>Writes a battle_stats file whose name carries a time minutesAhead from now, then a suffix unless told.</summary>
+    Public Function WriteBattle(gameDir As String, minutesAhead As Integer, json As JObject, Optional suffixed As Boolean = True) As String
+        Dim name = Date.Now.AddMinutes(minutesAhead).ToString("yyyyMMdd_HHmmss") & If(suffixed, "_" & Guid.NewGuid().ToString("N").Substring(0, 6), "") & ".json"
         Dim path = IO.Path.Combine(gameDir, "logs", "battle_stats", name)
         File.WriteAllText(path, json.ToString())
         Return path

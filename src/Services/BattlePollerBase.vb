@@ -192,9 +192,23 @@ Namespace Services
                 AppEventBus.RaiseBattleCompleted(newFile)
 
             Catch ex As Exception
-                ' A file that throws before it is marked as tracked, for example while the reader
-                ' opens it, is chosen again on the next tick.
                 RaiseError($"Failed to process battle stats {newFile}: {ex.Message}")
+                ' A file that throws before it is marked as tracked, for example a pending retry
+                ' file that was removed, counts as a failed read: it is retried, then skipped.
+                If Not _trackedFiles.Contains(newFile) Then
+                    If String.Equals(_retryFile, newFile, StringComparison.OrdinalIgnoreCase) Then
+                        _retriesMade += 1
+                        If _retriesMade >= _config.MaxRetries Then
+                            RaiseLog($"Exceeded retries for {newFile}; skipping")
+                            _retryFile = Nothing
+                            _retriesMade = 0
+                            _trackedFiles.Add(newFile)
+                        End If
+                    Else
+                        _retryFile = newFile
+                        _retriesMade = 0
+                    End If
+                End If
             End Try
         End Sub
 
@@ -250,13 +264,12 @@ Namespace Services
         End Function
 
         ''' <summary>
-        ''' The first two underscore-separated parts must be yyyyMMdd and HHmmss (15 characters when
-        ''' joined) or HHmm. The time must be followed by another underscore, because an extension
-        ''' left on the second part fails to parse. The result has Unspecified kind and is compared
-        ''' with local time.
+        ''' The first two underscore-separated parts of the name without its extension must be
+        ''' yyyyMMdd and HHmmss (15 characters when joined) or HHmm. The result has Unspecified kind
+        ''' and is compared with local time.
         ''' </summary>
         Protected Shared Function ParseStatsFileDatetime(filename As String) As DateTime
-            Dim parts = filename.Split("_"c)
+            Dim parts = System.IO.Path.GetFileNameWithoutExtension(filename).Split("_"c)
             If parts.Length < 2 Then Throw New FormatException("Filename does not contain enough parts.")
             Dim datePart = $"{parts(0)}_{parts(1)}"
             If datePart.Length = 15 Then

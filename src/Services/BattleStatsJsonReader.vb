@@ -215,9 +215,10 @@ Public Class BattleStatsJsonReader
                     ' Holds the team of the last matched vehicle with a nonzero team. It is
                     ' compared with common.winnerTeam below.
                     If pd.Team <> 0 Then winnerTeam = pd.Team
-                    ' Per-player values are assigned, not added. A player with several vehicle
-                    ' entries keeps only the last one here, while the squad totals include all of
-                    ' them.
+                    ' Per-player values are assigned, not added, except credits. A player with
+                    ' several vehicle entries keeps only the last one's battle figures here, while
+                    ' the squad totals include all of them. Credits add up like the totals, so the
+                    ' personal section below can swap out that player's whole share.
                     If data.Detailed.ContainsKey(dbid) Then
                         With data.Detailed(dbid)
                             .DamageDealt = pd.DamageDealt ' Выведенный игроком урон
@@ -227,8 +228,8 @@ Public Class BattleStatsJsonReader
                             .AssistedStun = pd.AssistedStun ' Выведенный игроком оглушенный урон
                             .Kills = pd.Kills ' Выведенный игроком уничтоженными игроками
                             .Team = pd.Team
-                            .Credits = veh.Credits
-                            .CreditsAfterShellCosts = veh.AfterShell
+                            .Credits += veh.Credits
+                            .CreditsAfterShellCosts += veh.AfterShell
                         End With
                     End If
                 Next

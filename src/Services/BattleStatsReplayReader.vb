@@ -367,9 +367,6 @@ Public Class BattleStatsReplayReader
                 ' common, Win keeps its initial value.
                 squadStats.Win = If(winningTeam <> 0 AndAlso winningTeam = commonWinningTeam, 1, 0)
             End If
-
-            ' Returns after the first block that parsed, so later blocks are not read.
-            Return squadStats
         Next
 
         Return squadStats

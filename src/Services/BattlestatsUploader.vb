@@ -54,6 +54,7 @@ Namespace Services
                 Using client As New HttpClient()
                     client.DefaultRequestHeaders.Accept.Clear()
                     client.DefaultRequestHeaders.Accept.Add(New MediaTypeWithQualityHeaderValue("application/json"))
+                    client.DefaultRequestHeaders.Authorization = New AuthenticationHeaderValue("Bearer", _authToken)
 
                     ' The payload is wrapped as {"battleData": ...}, so the service sees one
                     ' top-level property.

@@ -196,7 +196,8 @@ Namespace Services
                 Task.Run(Function() ReceiveLoopAsync())
                 RaiseEvent StatusChanged("Connected")
             Catch ex As Exception
-                _connected = False
+                ' Closes a socket left open by a failed handshake.
+                DisconnectInternal()
                 RaiseEvent StatusChanged($"Error: {ex.Message}")
                 DbgLog($"ConnectAsync exception: {ex}")
             End Try
@@ -290,6 +291,11 @@ Namespace Services
             Catch ex As Exception
                 DbgLog($"ReceiveLoop exception: {ex.Message}")
                 _connected = False
+                ' No response can come any more, so the waiting requests are failed.
+                For Each tcs In _pending.Values
+                    tcs.TrySetCanceled()
+                Next
+                _pending.Clear()
                 RaiseEvent StatusChanged("Disconnected")
             End Try
         End Function

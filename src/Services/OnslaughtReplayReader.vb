@@ -273,7 +273,9 @@ Public Class OnslaughtReplayReader
         If replayData.ExtraData IsNot Nothing AndAlso replayData.ExtraData.Count > 0 Then
             ' Iteriere alle ExtraData-Blöcke, bis wir einen mit personal.avatar finden
             For Each block As JObject In replayData.ExtraData
-                ' The first block that has personal.avatar wins. Later blocks are not read.
+                ' The first block that has personal.avatar wins. Later blocks are not read. A block
+                ' that failed to parse is a Nothing placeholder.
+                If block Is Nothing Then Continue For
                 Dim personal As JObject = Nothing
                 If block("personal") IsNot Nothing Then
                     personal = CType(block("personal"), JObject)

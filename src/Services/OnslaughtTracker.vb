@@ -231,6 +231,22 @@ Public Class OnslaughtTracker
             RaiseError(String.Format( _
                 System.Globalization.CultureInfo.InvariantCulture, _
                 "Failed to process stats {0}: {1}", newStatsFile, ex.Message))
+            ' A file that throws before it is tracked, such as a pending retry file that was
+            ' removed, counts as a failed read: it is retried, then skipped.
+            If Not _state.TrackedFiles.Contains(newStatsFile) Then
+                If String.Equals(_state.RetryFile, newStatsFile, StringComparison.OrdinalIgnoreCase) Then
+                    _state.RetriesMade += 1
+                    If _state.RetriesMade >= _state.Config.MaxRetries Then
+                        RaiseLog("Exceeded retries for " & newStatsFile & "; skipping")
+                        _state.RetryFile = Nothing
+                        _state.RetriesMade = 0
+                        _state.TrackedFiles.Add(newStatsFile)
+                    End If
+                Else
+                    _state.RetryFile = newStatsFile
+                    _state.RetriesMade = 0
+                End If
+            End If
         End Try
     End Sub
 
@@ -277,13 +293,13 @@ Public Class OnslaughtTracker
     End Function
 
     Private Shared Function ParseStatsFileDatetime(ByVal filename As String) As Date
-        Dim parts() As String = filename.Split({"_"c})
+        Dim parts() As String = IO.Path.GetFileNameWithoutExtension(filename).Split({"_"c})
         If parts.Length < 2 Then
             Throw New FormatException("Filename does not contain enough parts.")
         End If
-        ' Only the first two underscore parts form the timestamp. A 15-character result (8 + 1 +
-        ' 6) is parsed with seconds; any other length is tried as HHmm and throws FormatException
-        ' if it does not fit.
+        ' Only the first two underscore parts of the name without its extension form the
+        ' timestamp. A 15-character result (8 + 1 + 6) is parsed with seconds; any other length is
+        ' tried as HHmm and throws FormatException if it does not fit.
         Dim dateString As String = String.Format( _
             System.Globalization.CultureInfo.InvariantCulture, _
             "{0}_{1}", parts(0), parts(1))

@@ -130,9 +130,9 @@ Public Class StairsProcessor
                 'retries = 0 means no retries offered — step back on failure
                 hasRetriesLeft = False
             Else
-                ' With Retries = 3, the first two failures stay (RetriesUsed goes to 1, then 2)
-                ' and the third steps back. Retries = 1 acts like 0.
-                hasRetriesLeft = currentStair.RetriesUsed < (currentStair.Retries.Value - 1)
+                ' With Retries = 3, the first three failures stay (RetriesUsed goes to 1, 2, then
+                ' 3) and the fourth steps back.
+                hasRetriesLeft = currentStair.RetriesUsed < currentStair.Retries.Value
             End If
 
             If hasRetriesLeft Then

@@ -27,9 +27,9 @@ Friend NotInheritable Class VersusHtmlWriter
         Try
             Dim html = BuildHtml(sideALabel, sideBLabel, sideAWins, sideBWins, bestOfN, mode, rounds,
                                  fontFamily, fontSize, deciderLabel, matchPointLabel)
-            ' Creates the output folder on first use. A bare file name gives an empty directory,
-            ' so CreateDirectory throws and the catch absorbs it.
-            Directory.CreateDirectory(Path.GetDirectoryName(outputPath))
+            ' Creates the output folder on first use. A bare file name has no folder to create.
+            Dim folder = Path.GetDirectoryName(outputPath)
+            If Not String.IsNullOrEmpty(folder) Then Directory.CreateDirectory(folder)
             File.WriteAllText(outputPath, html, System.Text.Encoding.UTF8)
         Catch
         End Try
@@ -56,8 +56,8 @@ Friend NotInheritable Class VersusHtmlWriter
         Dim vsFontSize = CInt(fontSize * 1.5)
         Dim bonFontSize = CInt(vsFontSize * 0.4)
 
-        ' Majority of the series: BO5 needs 3 wins, BO3 needs 2, BO4 needs 2.
-        Dim winsNeeded = CInt(Math.Ceiling(bestOfN / 2.0))
+        ' Majority of the series: BO5 needs 3 wins, BO3 needs 2, BO4 needs 3.
+        Dim winsNeeded = bestOfN \ 2 + 1
         Dim stateLabel As String = ""
         ' A label only appears while neither side has won yet. In BO5, 2:2 gives DECIDER and 2:1
         ' gives MATCH POINT.
@@ -80,7 +80,7 @@ Friend NotInheritable Class VersusHtmlWriter
         sb.AppendLine("<title>Versus</title>")
         sb.AppendLine("<style>")
         sb.AppendLine("  * { box-sizing: border-box; margin: 0; padding: 0; }")
-        sb.AppendLine($"  body {{ background: transparent; font-family: '{fontFamily}', sans-serif; color: white; display: flex; flex-direction: column; align-items: center; padding: 8px; min-width: 340px; }}")
+        sb.AppendLine($"  body {{ background: transparent; font-family: {fontFamily}, sans-serif; color: white; display: flex; flex-direction: column; align-items: center; padding: 8px; min-width: 340px; }}")
         sb.AppendLine("  .scoreboard { display: grid; grid-template-columns: 1fr auto 1fr; align-items: center; gap: 16px; border-radius: 10px; padding: 14px 20px; width: 100%; }")
         sb.AppendLine("  .side { display: flex; flex-direction: column; align-items: center; gap: 8px; }")
         sb.AppendLine($"  .team-name {{ font-size: {fontSize}px; font-weight: bold; text-align: center; -webkit-text-stroke: 1px rgba(255,255,255,0.55); }}")

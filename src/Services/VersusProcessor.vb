@@ -101,8 +101,8 @@ Public Class VersusProcessor
 
         RaiseEvent RoundProcessed(roundResult)
 
-        ' BestOfN 5 gives Ceiling(2.5) = 3 wins needed, and BestOfN 4 gives 2.
-        Dim winsNeeded As Integer = CInt(Math.Ceiling(_versusConfig.BestOfN / 2))
+        ' A majority of BestOfN: 5 and 4 need 3 wins, 3 needs 2.
+        Dim winsNeeded As Integer = _versusConfig.BestOfN \ 2 + 1
         If _sideAWins >= winsNeeded OrElse _sideBWins >= winsNeeded Then
             ' Only one side gains a win per round, so both cannot reach the target in the same
             ' battle.

@@ -47,7 +47,7 @@ Public Class YouTubeAuthService
             ' stored entry.
             _credential = Await GoogleWebAuthorizationBroker.AuthorizeAsync(
                 secrets,
-                {YouTubeService.Scope.YoutubeReadonly},
+                {YouTubeService.Scope.YoutubeForceSsl},
                 "user",
                 Threading.CancellationToken.None,
                 _store)
@@ -77,7 +77,7 @@ Public Class YouTubeAuthService
             }
             _credential = Await GoogleWebAuthorizationBroker.AuthorizeAsync(
                 secrets,
-                {YouTubeService.Scope.YoutubeReadonly},
+                {YouTubeService.Scope.YoutubeForceSsl},
                 "user",
                 ct,
                 _store)

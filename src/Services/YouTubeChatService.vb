@@ -34,7 +34,9 @@ Public Class YouTubeChatService
         ' one.
         _nextPageToken = Nothing
         _cts = New Threading.CancellationTokenSource()
-        _pollingTask = Task.Run(Function() PollLoopAsync(_cts.Token))
+        ' The token is taken now: the loop must not read a field a later call replaces.
+        Dim ct = _cts.Token
+        _pollingTask = Task.Run(Function() PollLoopAsync(ct))
     End Sub
 
     ''' <summary>Stop the polling loop.</summary>

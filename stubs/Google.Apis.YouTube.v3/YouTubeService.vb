@@ -55,6 +55,7 @@ Namespace Google.Apis.YouTube.v3
         End Property
 
         Public Class Scope
+            Public Const YoutubeForceSsl As String = "https://www.googleapis.com/auth/youtube.force-ssl"
             Public Const YoutubeReadonly As String = "https://www.googleapis.com/auth/youtube.readonly"
         End Class
     End Class

@@ -4,7 +4,7 @@
 '   POST /chat-users/award-xp and POST /chat-users/{id}/spend-xp, each with a Bearer token;
 ' - its sign-in server (Services/WotAuthService.vb): GET /auth/wot/login?realm=..,
 '   GET /auth/wot/result?state=.., and the login page the browser is sent to (/auth/wot/authorize);
-' - its stats server (Services/BattlestatsUploader.vb): POST /api/battle-data.
+' - its stats server (Services/BattlestatsUploader.vb): POST /api/battle-data, with a Bearer token.
 ' Being a billing service, it answers every account unpaid (plan "free", no expiry, the program's
 ' components disabled); only a test's own PUT /subscription sets another plan or an expiry.
 ' With "--backend-state FILE" its accounts, tokens, XP and battle data outlive a restart.
@@ -101,12 +101,11 @@ Public Class BackendStandIn
 
     Private Function Route(method As String, path As String, req As HttpListenerRequest, text As String) As (Status As Integer, Body As String, Effect As String)
         Dim parts = path.Split("/"c, StringSplitOptions.RemoveEmptyEntries)
-        ' The sign-in server and the stats server take no token.
+        ' The sign-in server takes no token, nor does the stats server's list of what it kept.
         Select Case method & " " & path
             Case "GET /auth/wot/login" : Return StartLogin(req.QueryString("realm"))
             Case "GET /auth/wot/authorize" : Return CompleteLogin(req.QueryString("state"))
             Case "GET /auth/wot/result" : Return LoginResult(req.QueryString("state"))
-            Case "POST /api/battle-data" : Return KeepBattleData(text)
             Case "GET /api/battle-data" : Return (200, Json(_state.BattleData), $"{_state.BattleData.Count} battle(s) kept")
         End Select
 
@@ -120,6 +119,7 @@ Public Class BackendStandIn
         If path = "/subscription" AndAlso method = "GET" Then Return (200, PlanJson(account), $"plan {account.Plan} for account {account.Id}")
         If path = "/subscription" AndAlso method = "PUT" Then Return SetPlan(account, text)
         If path = "/chat-users/award-xp" AndAlso method = "POST" Then Return Award(account, text)
+        If path = "/api/battle-data" AndAlso method = "POST" Then Return KeepBattleData(text)
         If parts.Length = 3 AndAlso parts(0) = "chat-users" Then
             Dim channel = Uri.UnescapeDataString(parts(1))
             If parts(2) = "xp" AndAlso method = "GET" Then

@@ -21,7 +21,7 @@ Public Module YouTubeSignIn
     ''' <summary>Stores the token as the sign-in stores it: the scope the tab asks for, issued now.</summary>
     Public Sub StoreToken(accessToken As String, lifetime As TimeSpan)
         Dim token As New TokenResponse With {
-            .AccessToken = accessToken, .TokenType = "Bearer", .Scope = YouTubeService.Scope.YoutubeReadonly,
+            .AccessToken = accessToken, .TokenType = "Bearer", .Scope = YouTubeService.Scope.YoutubeForceSsl,
             .ExpiresInSeconds = CLng(lifetime.TotalSeconds), .IssuedUtc = Date.UtcNow}
         Call New DpapiDataStore().StoreAsync("user", token).Wait()
     End Sub
