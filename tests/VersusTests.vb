@@ -19,6 +19,7 @@ Public Class VersusTests
                        form.Show()
                        tab.SetWotInstallPath(game)
                        Find(Of RadioButton)(tab, "rbModeTeam").Checked = True
+                       Find(Of RadioButton)(tab, "rbOutputHtml").Checked = True
                        Find(Of ListBox)(tab, "lstSideA").Items.Add("Alpha")
                        Find(Of ListBox)(tab, "lstSideB").Items.Add("Bravo")
                        Find(Of TextBox)(tab, "txtSideAName").Text = "Reds"
@@ -41,6 +42,7 @@ Public Class VersusTests
                        Assert.Contains(">Reds</div><div class=""counter-tile""><span class=""counter-val"" id=""wins-a"">1<", html)
                        Assert.Contains(">Blues</div><div class=""counter-tile""><span class=""counter-val"" id=""wins-b"">0<", html)
                        Assert.Contains(">BO1<", html)
+                       Assert.Contains("<span class=""log-map"">Mines</span><span class=""log-val"">3 / 1</span>", html)
                    End Using
 
                    ' The next start of the program loads the setup saved when the match ended.
@@ -119,7 +121,7 @@ Public Class VersusTests
     <Fact>
     Public Sub TeamsAddUpInPointsModeAndTheMajorityEndsTheMatch()
         Dim cfg As New VersusConfig With {
-            .Mode = VersusMode.TeamVsTeam, .BestOfN = 3, .UsePoints = True, .KillMultiplier = 100, .WinMultiplier = 1000,
+            .Mode = VersusMode.TeamVsTeam, .BestOfN = 4, .UsePoints = True, .KillMultiplier = 100, .WinMultiplier = 1000,
             .SideAPlayers = New List(Of String) From {"Alpha", "Charlie"},
             .SideBPlayers = New List(Of String) From {"Bravo", "Delta"},
             .Rules = New List(Of VersusRule) From {Rule(VersusField.Kills)}}
@@ -132,8 +134,8 @@ Public Class VersusTests
             ("Delta", "14", Vehicle(600, 0, 1, team:=2)))
         ' Points: damage + assistance + credits + net credits + kills * 100 + win * 1000.
         ' A: 1500 + 100 + 30000 + 25000 + 300 + 1000; B: 2100 + 0 + 30000 + 0 + 100 + 0.
-        ' Two wins of a best of 3 end the match.
-        Assert.Equal({"SideA 57900/32200 1:0", "SideA 57900/32200 2:0", "match SideA 2:0"},
-                     Play(cfg, battle(), battle()))
+        ' Three wins of a best of 4 end the match.
+        Assert.Equal({"SideA 57900/32200 1:0", "SideA 57900/32200 2:0", "SideA 57900/32200 3:0", "match SideA 3:0"},
+                     Play(cfg, battle(), battle(), battle()))
     End Sub
 End Class

@@ -111,12 +111,13 @@ Public Partial Class LadderControl
 #Region "Squad"
 
     Private Sub BtnAddPlayer_Click(sender As Object, e As EventArgs)
-        Dim dlg As New AddPlayerForm()
         ' Cancelled or blank names are ignored. Duplicate names are allowed.
-        If dlg.ShowDialog(Me) = DialogResult.OK AndAlso
-           Not String.IsNullOrWhiteSpace(dlg.PlayerName) Then
-            lstPlayers.Items.Add(dlg.PlayerName)
-        End If
+        Using dlg As New AddPlayerForm()
+            If dlg.ShowDialog(Me) = DialogResult.OK AndAlso
+               Not String.IsNullOrWhiteSpace(dlg.PlayerName) Then
+                lstPlayers.Items.Add(dlg.PlayerName)
+            End If
+        End Using
     End Sub
 
     Private Sub BtnRemovePlayer_Click(sender As Object, e As EventArgs)

@@ -250,10 +250,11 @@ Public Class VersusControl
     ' ── Player list event handlers ────────────────────────────────────────────
 
     Private Sub BtnAddSideA_Click(sender As Object, e As EventArgs)
-        Dim dlg As New AddPlayerForm()
-        If dlg.ShowDialog(Me) = DialogResult.OK AndAlso Not String.IsNullOrWhiteSpace(dlg.PlayerName) Then
-            lstSideA.Items.Add(dlg.PlayerName)
-        End If
+        Using dlg As New AddPlayerForm()
+            If dlg.ShowDialog(Me) = DialogResult.OK AndAlso Not String.IsNullOrWhiteSpace(dlg.PlayerName) Then
+                lstSideA.Items.Add(dlg.PlayerName)
+            End If
+        End Using
     End Sub
 
     Private Sub BtnRemSideA_Click(sender As Object, e As EventArgs)
@@ -261,10 +262,11 @@ Public Class VersusControl
     End Sub
 
     Private Sub BtnAddSideB_Click(sender As Object, e As EventArgs)
-        Dim dlg As New AddPlayerForm()
-        If dlg.ShowDialog(Me) = DialogResult.OK AndAlso Not String.IsNullOrWhiteSpace(dlg.PlayerName) Then
-            lstSideB.Items.Add(dlg.PlayerName)
-        End If
+        Using dlg As New AddPlayerForm()
+            If dlg.ShowDialog(Me) = DialogResult.OK AndAlso Not String.IsNullOrWhiteSpace(dlg.PlayerName) Then
+                lstSideB.Items.Add(dlg.PlayerName)
+            End If
+        End Using
     End Sub
 
     Private Sub BtnRemSideB_Click(sender As Object, e As EventArgs)
@@ -482,6 +484,9 @@ Public Class VersusControl
         WriteWidget(0, 0, New List(Of VersusRoundResult)().AsReadOnly())
         ' OBS is used only when a host is configured. If connecting fails, source setup is skipped
         ' and tracking still starts. Later pushes check IsConnected again.
+        ' Stop, or Stop and Start again, may be clicked while OBS is awaited: only the processor
+        ' made by this click is started, and only while it is still the current one.
+        Dim processor = _processor
         If _outputMode = TrackerOutputMode.Obs AndAlso _obs IsNot Nothing AndAlso Not String.IsNullOrEmpty(My.Settings.ObsHost) Then
             If Not _obs.IsConnected Then Await _obs.ConnectAsync()
             ' The widget file has just been written, so the file URI given to OBS points at an
@@ -490,7 +495,7 @@ Public Class VersusControl
         End If
         ' Start runs last, after the handlers are attached and the log, score and widget are
         ' reset, so no round of the new session can arrive into stale state.
-        _processor.Start()
+        If processor Is _processor Then processor.Start()
     End Sub
 
     Private Sub BtnStop_Click(sender As Object, e As EventArgs)
@@ -627,11 +632,8 @@ Public Class VersusControl
         Dim modeStr As String = If(rbMode1v1.Checked, "1v1", "Team")
         Dim fontFam As String = If(cmbFontFamily.SelectedItem IsNot Nothing, cmbFontFamily.SelectedItem.ToString(), "")
         Dim fontSz As Integer = If(cmbFontSize.SelectedItem IsNot Nothing, CInt(cmbFontSize.SelectedItem), 0)
-        ' In HTML output mode the writer always gets an empty round list, so the widget file holds
-        ' only the score; the round history reaches the file only in OBS mode.
-        Dim roundsList As IReadOnlyList(Of VersusRoundResult) = If(_outputMode = TrackerOutputMode.Obs,
-                                                                   rounds,
-                                                                   New List(Of VersusRoundResult)())
+        ' The round history reaches the widget file in both output modes.
+        Dim roundsList As IReadOnlyList(Of VersusRoundResult) = rounds
         VersusHtmlWriter.Write(
             txtSideAName.Text, txtSideBName.Text,
             sideAWins, sideBWins,

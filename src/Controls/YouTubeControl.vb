@@ -145,6 +145,7 @@ Public Partial Class YouTubeControl
 
         ' The token cancels after two minutes, so a sign-in the user never completes doesn't keep
         ' Connect disabled indefinitely.
+        _connectCts?.Dispose()
         _connectCts = New Threading.CancellationTokenSource(TimeSpan.FromMinutes(2))
         Dim success = Await _auth.ConnectAsync(_connectCts.Token)
         If success Then
