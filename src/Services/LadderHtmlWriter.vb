@@ -14,11 +14,12 @@ Friend NotInheritable Class LadderHtmlWriter
                             battleLog As IReadOnlyList(Of LadderBattleLogEntry),
                             outputPath As String)
         ' Every exception is swallowed, so the caller gets no signal when building or writing
-        ' fails. That includes a Nothing passedStairNumbers or stairs, or an output path with no
-        ' directory part.
+        ' fails. That includes a Nothing passedStairNumbers or stairs. A bare file name has no
+        ' folder to create.
         Try
             Dim html As String = BuildHtml(stairs, currentStairNumber, passedStairNumbers, battleLog)
-            IO.Directory.CreateDirectory(IO.Path.GetDirectoryName(outputPath))
+            Dim folder As String = IO.Path.GetDirectoryName(outputPath)
+            If Not String.IsNullOrEmpty(folder) Then IO.Directory.CreateDirectory(folder)
             ' UTF-8 matches the charset declared in the page head, which the emoji and arrow
             ' entities depend on.
             IO.File.WriteAllText(outputPath, html, System.Text.Encoding.UTF8)
