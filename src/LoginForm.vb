@@ -62,7 +62,6 @@ Public Class LoginForm
                 Return
             End If
 
-            If IsDisposed Then Return
             My.Settings.WotAccountId    = account.AccountId
             My.Settings.WotNickname     = account.Nickname
             My.Settings.ServerAuthToken = account.Token

@@ -67,15 +67,15 @@ Partial Friend Class MainForm
     Private Sub RunWotmodUpdate()
         Dim result = Services.WotModUpdater.TryUpdate(My.Settings.WotInstallPath)
         ' A null version from the updater keeps the stored game version.
-        settingsControl.UpdateGameVersionLabel(If(result.Item2, My.Settings.WotGameVersion))
+        settingsControl.UpdateGameVersionLabel(If(result.gameVersion, My.Settings.WotGameVersion))
         ' Unlike the manual update, a failed automatic run leaves the status line unchanged.
-        If result.Item1 Then settingsControl.SetObsStatus(result.Item3)
+        If result.deployed Then settingsControl.SetObsStatus(result.message)
     End Sub
 
     Private Sub OnUpdateWotmodRequested()
         Dim result = Services.WotModUpdater.TryUpdate(My.Settings.WotInstallPath)
-        settingsControl.UpdateGameVersionLabel(If(result.Item2, My.Settings.WotGameVersion))
-        settingsControl.SetObsStatus(result.Item3)
+        settingsControl.UpdateGameVersionLabel(If(result.gameVersion, My.Settings.WotGameVersion))
+        settingsControl.SetObsStatus(result.message)
     End Sub
 
     Private _expiryCheckTimer As System.Windows.Forms.Timer
@@ -279,11 +279,11 @@ Partial Friend Class MainForm
             Dim result = Await Task.Run(Function()
                                             Return Services.WotIconUpdater.TryUpdateIcons(My.Settings.WotInstallPath)
                                         End Function)
-            settingsControl.SetObsStatus(result.Item4)
-            If result.Item1 Then
-                MessageBox.Show(result.Item4, My.Resources.Strings.Onslaught_UpdateIcons, MessageBoxButtons.OK, MessageBoxIcon.Information)
+            settingsControl.SetObsStatus(result.message)
+            If result.updated Then
+                MessageBox.Show(result.message, My.Resources.Strings.Onslaught_UpdateIcons, MessageBoxButtons.OK, MessageBoxIcon.Information)
             Else
-                MessageBox.Show(result.Item4, My.Resources.Strings.Onslaught_UpdateIcons, MessageBoxButtons.OK, MessageBoxIcon.Warning)
+                MessageBox.Show(result.message, My.Resources.Strings.Onslaught_UpdateIcons, MessageBoxButtons.OK, MessageBoxIcon.Warning)
             End If
         Catch ex As Exception
             settingsControl.SetObsStatus("Icon update failed: " & ex.Message)

@@ -25,11 +25,11 @@ Partial Class BattleTrackerControl
     Private btnSave As Button
     Private txtSaveLocation As TextBox
     Private btnSelectFolder As Button
-    Private rowVS As New Panel
+    Private rowVS As Panel
     Private dgvVS As DataGridView
     Private dgvH As DataGridView
     Private btnAddSet As Button
-    Private rowCurrentSet As New Panel
+    Private rowCurrentSet As Panel
     Private lblSetTitle As Label
     Private panelSetForPlayer As Panel
     Private panelSetForTeam As Panel
@@ -38,9 +38,9 @@ Partial Class BattleTrackerControl
     Private Panel4 As Panel
     Private lblSet As Label
     Private lblTeamA As Label
-    Private lblTeamAExtra As Label
+    Private lblStun As Label
     Private lblTeamB As Label
-    Private lblTeamBExtra As Label
+    Private lblBattleWin As Label
     Private lblNameSet As Label
     Private lblTankSet As Label
     Private opDpm As RadioButton
@@ -110,8 +110,8 @@ Partial Class BattleTrackerControl
         opDpm = New RadioButton()
         lblNameSet = New Label()
         lblTankSet = New Label()
-        lblTeamBExtra = New Label()
-        lblTeamAExtra = New Label()
+        lblBattleWin = New Label()
+        lblStun = New Label()
         lblSet = New Label()
         opTank = New RadioButton()
         opName = New RadioButton()
@@ -360,8 +360,8 @@ Partial Class BattleTrackerControl
         Panel4.Controls.Add(opDpm)
         Panel4.Controls.Add(lblNameSet)
         Panel4.Controls.Add(lblTankSet)
-        Panel4.Controls.Add(lblTeamBExtra)
-        Panel4.Controls.Add(lblTeamAExtra)
+        Panel4.Controls.Add(lblBattleWin)
+        Panel4.Controls.Add(lblStun)
         Panel4.Controls.Add(lblSet)
         Panel4.Controls.Add(opTank)
         Panel4.Controls.Add(opName)
@@ -542,23 +542,23 @@ Partial Class BattleTrackerControl
         lblTankSet.Text = "Tank"
         lblTankSet.TextAlign = ContentAlignment.MiddleLeft
     ' 
-    ' lblTeamBExtra
+    ' lblBattleWin
     ' 
-        lblTeamBExtra.Location = New Point(4, 169)
-        lblTeamBExtra.Name = "lblTeamBExtra"
-        lblTeamBExtra.Size = New Size(72, 15)
-        lblTeamBExtra.TabIndex = 11
-        lblTeamBExtra.Text = "Win battle"
-        lblTeamBExtra.TextAlign = ContentAlignment.MiddleLeft
+        lblBattleWin.Location = New Point(4, 169)
+        lblBattleWin.Name = "lblBattleWin"
+        lblBattleWin.Size = New Size(72, 15)
+        lblBattleWin.TabIndex = 11
+        lblBattleWin.Text = "Win battle"
+        lblBattleWin.TextAlign = ContentAlignment.MiddleLeft
     ' 
-    ' lblTeamAExtra
+    ' lblStun
     ' 
-        lblTeamAExtra.Location = New Point(4, 151)
-        lblTeamAExtra.Name = "lblTeamAExtra"
-        lblTeamAExtra.Size = New Size(72, 15)
-        lblTeamAExtra.TabIndex = 10
-        lblTeamAExtra.Text = "Stun"
-        lblTeamAExtra.TextAlign = ContentAlignment.MiddleLeft
+        lblStun.Location = New Point(4, 151)
+        lblStun.Name = "lblStun"
+        lblStun.Size = New Size(72, 15)
+        lblStun.TabIndex = 10
+        lblStun.Text = "Stun"
+        lblStun.TextAlign = ContentAlignment.MiddleLeft
     ' 
     ' lblSet
     ' 

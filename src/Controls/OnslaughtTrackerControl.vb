@@ -61,10 +61,10 @@ Partial Public Class OnslaughtTrackerControl
 
         ' Setting the radios raises OnOutputModeChanged, so the saved value is assigned to the
         ' mode field afterwards.
-        Dim m = CType(My.Settings.OnslaughtOutputMode, TrackerOutputMode)
-        rbModeObs.Checked = (m = TrackerOutputMode.Obs)
-        rbModeHtml.Checked = (m = TrackerOutputMode.HtmlWidget)
-        _outputMode = m
+        Dim savedMode = CType(My.Settings.OnslaughtOutputMode, TrackerOutputMode)
+        rbModeObs.Checked = (savedMode = TrackerOutputMode.Obs)
+        rbModeHtml.Checked = (savedMode = TrackerOutputMode.HtmlWidget)
+        _outputMode = savedMode
     End Sub
 
     Private Sub OnOutputModeChanged(sender As Object, e As EventArgs)
@@ -130,10 +130,10 @@ Partial Public Class OnslaughtTrackerControl
            _obs IsNot Nothing AndAlso
            _obs.IsConnected Then
 
-            Dim obs As ObsOnslaughtDto = ObsOnslaughtDto.FromOnslaughtState(
+            Dim dto As ObsOnslaughtDto = ObsOnslaughtDto.FromOnslaughtState(
                     rating, history, boost, qualActive)
             ' The task is not awaited, so the handler returns before the push completes.
-            _obs.PushOnslaughtAsync(obs)
+            _obs.PushOnslaughtAsync(dto)
         End If
     End Sub
 
@@ -208,10 +208,10 @@ Partial Public Class OnslaughtTrackerControl
 
         SyncLock _syncRoot
             ' The "u" format does not convert to UTC, so the trailing Z is printed on local time.
-            Dim ts = $"[{DateTime.Now.ToString("u")}] {message}"
+            Dim logLine = $"[{DateTime.Now.ToString("u")}] {message}"
             ' The newline goes only between entries, leaving no blank first line.
             If txtLog.TextLength > 0 Then txtLog.AppendText(Environment.NewLine)
-            txtLog.AppendText(ts)
+            txtLog.AppendText(logLine)
             txtLog.SelectionStart = txtLog.TextLength
             txtLog.ScrollToCaret()
         End SyncLock

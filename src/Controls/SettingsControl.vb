@@ -39,21 +39,21 @@ Partial Public Class SettingsControl
         cmbLanguage.Items.Clear()
         cmbLanguage.Items.Add("en - English")
         cmbLanguage.Items.Add("uk - Українська")
-        Dim lang = If(Global.WotStreamPlus.My.Settings.UILanguage, "en")
+        Dim lang = If(My.Settings.UILanguage, "en")
         lang = lang.ToLower()
         ' Items are matched on their "code - " prefix, so an unknown saved code finds nothing and
         ' English (index 0) is selected.
         Dim idx = cmbLanguage.Items.Cast(Of String).ToList().FindIndex(Function(s) s.StartsWith(lang & " - ", StringComparison.OrdinalIgnoreCase))
         cmbLanguage.SelectedIndex = If(idx >= 0, idx, 0)
-        chkMinimize.Checked = Global.WotStreamPlus.My.Settings.MinimizeToTray
-        txtWotPath.Text = Global.WotStreamPlus.My.Settings.WotInstallPath
-        txtObsHost.Text = Global.WotStreamPlus.My.Settings.ObsHost
+        chkMinimize.Checked = My.Settings.MinimizeToTray
+        txtWotPath.Text = My.Settings.WotInstallPath
+        txtObsHost.Text = My.Settings.ObsHost
         ' A stored port of zero or less shows the default 4455.
-        numObsPort.Value = If(Global.WotStreamPlus.My.Settings.ObsPort > 0, Global.WotStreamPlus.My.Settings.ObsPort, 4455)
-        txtObsPassword.Text = Global.WotStreamPlus.My.Settings.ObsPassword
-        chkObsAuto.Checked = Global.WotStreamPlus.My.Settings.ObsAutoConnect
-        lblGameVersion.Text = If(String.IsNullOrEmpty(Global.WotStreamPlus.My.Settings.WotGameVersion), "--", Global.WotStreamPlus.My.Settings.WotGameVersion)
-        Dim hours = Global.WotStreamPlus.My.Settings.SubExpiryCheckIntervalHours
+        numObsPort.Value = If(My.Settings.ObsPort > 0, My.Settings.ObsPort, 4455)
+        txtObsPassword.Text = My.Settings.ObsPassword
+        chkObsAuto.Checked = My.Settings.ObsAutoConnect
+        lblGameVersion.Text = If(String.IsNullOrEmpty(My.Settings.WotGameVersion), "--", My.Settings.WotGameVersion)
+        Dim hours = My.Settings.SubExpiryCheckIntervalHours
         Dim safeHours = If(hours >= 1 AndAlso hours <= 8, hours, 4)
         ' Combo items run "1 h" to "8 h" in order, so index = hours - 1. A saved value outside 1
         ' to 8 falls back to 4 hours (index 3).
@@ -81,29 +81,29 @@ Partial Public Class SettingsControl
     Friend Sub BtnSave_Click(sender As Object, e As EventArgs)
         ' Old values are read before anything is overwritten, so the change events below fire only
         ' when a value really differs.
-        Dim oldLang = Global.WotStreamPlus.My.Settings.UILanguage
-        Dim oldExpiryInterval = Global.WotStreamPlus.My.Settings.SubExpiryCheckIntervalHours
+        Dim oldLang = My.Settings.UILanguage
+        Dim oldExpiryInterval = My.Settings.SubExpiryCheckIntervalHours
         Dim item = If(cmbLanguage.SelectedItem?.ToString(), "en - English")
         ' Only the code before " - " is stored, e.g. "uk - Українська" becomes "uk". The Load
         ' prefix match depends on this format.
-        Global.WotStreamPlus.My.Settings.UILanguage = item.Split(New String() {" - "}, StringSplitOptions.None)(0).Trim()
-        Global.WotStreamPlus.My.Settings.MinimizeToTray = chkMinimize.Checked
-        Global.WotStreamPlus.My.Settings.WotInstallPath = txtWotPath.Text
-        Global.WotStreamPlus.My.Settings.ObsHost = txtObsHost.Text
-        Global.WotStreamPlus.My.Settings.ObsPort = CInt(numObsPort.Value)
-        Global.WotStreamPlus.My.Settings.ObsPassword = txtObsPassword.Text
-        Global.WotStreamPlus.My.Settings.ObsAutoConnect = chkObsAuto.Checked
+        My.Settings.UILanguage = item.Split(New String() {" - "}, StringSplitOptions.None)(0).Trim()
+        My.Settings.MinimizeToTray = chkMinimize.Checked
+        My.Settings.WotInstallPath = txtWotPath.Text
+        My.Settings.ObsHost = txtObsHost.Text
+        My.Settings.ObsPort = CInt(numObsPort.Value)
+        My.Settings.ObsPassword = txtObsPassword.Text
+        My.Settings.ObsAutoConnect = chkObsAuto.Checked
         ' Inverse of the mapping in Load. For example, index 3 ("4 h") is stored as 4.
-        Global.WotStreamPlus.My.Settings.SubExpiryCheckIntervalHours = cmbExpiryInterval.SelectedIndex + 1
-        Global.WotStreamPlus.My.Settings.Save()
+        My.Settings.SubExpiryCheckIntervalHours = cmbExpiryInterval.SelectedIndex + 1
+        My.Settings.Save()
         ' Raised after Save() and before the language and interval events, so handlers see the
         ' settings already persisted.
         RaiseEvent SettingsApplied()
-        If Global.WotStreamPlus.My.Settings.UILanguage <> oldLang Then
-            RaiseEvent LanguageChanged(Global.WotStreamPlus.My.Settings.UILanguage)
+        If My.Settings.UILanguage <> oldLang Then
+            RaiseEvent LanguageChanged(My.Settings.UILanguage)
         End If
-        If Global.WotStreamPlus.My.Settings.SubExpiryCheckIntervalHours <> oldExpiryInterval Then
-            RaiseEvent ExpiryIntervalChanged(Global.WotStreamPlus.My.Settings.SubExpiryCheckIntervalHours)
+        If My.Settings.SubExpiryCheckIntervalHours <> oldExpiryInterval Then
+            RaiseEvent ExpiryIntervalChanged(My.Settings.SubExpiryCheckIntervalHours)
         End If
     End Sub
 

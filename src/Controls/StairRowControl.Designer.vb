@@ -21,7 +21,7 @@ Partial Class StairRowControl
     Private txtFrags As System.Windows.Forms.TextBox
     Friend txtPrize As System.Windows.Forms.TextBox
     Private txtRetries As System.Windows.Forms.TextBox
-    Friend picResult As System.Windows.Forms.Panel
+    Friend pnlResult As System.Windows.Forms.Panel
     Private btnDelete As System.Windows.Forms.Button
 
     <Global.System.Diagnostics.DebuggerStepThrough()>
@@ -31,7 +31,7 @@ Partial Class StairRowControl
         Me.txtFrags = New System.Windows.Forms.TextBox()
         Me.txtPrize = New System.Windows.Forms.TextBox()
         Me.txtRetries = New System.Windows.Forms.TextBox()
-        Me.picResult = New System.Windows.Forms.Panel()
+        Me.pnlResult = New System.Windows.Forms.Panel()
         Me.btnDelete = New System.Windows.Forms.Button()
         '
         'lblNumber
@@ -69,12 +69,12 @@ Partial Class StairRowControl
         Me.txtRetries.Size = New System.Drawing.Size(52, 22)
         Me.txtRetries.Text = ""
         '
-        'picResult
+        'pnlResult
         '
-        Me.picResult.Location = New System.Drawing.Point(298, 6)
-        Me.picResult.Size = New System.Drawing.Size(20, 20)
-        Me.picResult.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
-        Me.picResult.BackColor = System.Drawing.Color.White
+        Me.pnlResult.Location = New System.Drawing.Point(298, 6)
+        Me.pnlResult.Size = New System.Drawing.Size(20, 20)
+        Me.pnlResult.BorderStyle = System.Windows.Forms.BorderStyle.FixedSingle
+        Me.pnlResult.BackColor = System.Drawing.Color.White
         '
         'btnDelete
         '
@@ -90,7 +90,7 @@ Partial Class StairRowControl
         Me.Controls.Add(Me.txtFrags)
         Me.Controls.Add(Me.txtPrize)
         Me.Controls.Add(Me.txtRetries)
-        Me.Controls.Add(Me.picResult)
+        Me.Controls.Add(Me.pnlResult)
         Me.Controls.Add(Me.btnDelete)
     End Sub
 End Class

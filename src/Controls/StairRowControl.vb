@@ -18,7 +18,7 @@ Public Class StairRowControl
         AddHandler btnDelete.Click, AddressOf BtnDelete_Click
         AddHandler txtFrags.KeyPress, AddressOf NumericOnly_KeyPress
         AddHandler txtRetries.KeyPress, AddressOf NumericOnly_KeyPress
-        AddHandler picResult.Paint, AddressOf PicResult_Paint
+        AddHandler pnlResult.Paint, AddressOf PnlResult_Paint
     End Sub
 
     Public Property StairNumber As Integer
@@ -69,8 +69,8 @@ Public Class StairRowControl
         End Get
         Set(value As Boolean)
             _isReached = value
-            picResult.BackColor = If(value, Color.LightGreen, Color.White)
-            picResult.Invalidate()
+            pnlResult.BackColor = If(value, Color.LightGreen, Color.White)
+            pnlResult.Invalidate()
         End Set
     End Property
 
@@ -113,15 +113,15 @@ Public Class StairRowControl
         End If
     End Sub
 
-    Private Sub PicResult_Paint(sender As Object, e As PaintEventArgs)
+    Private Sub PnlResult_Paint(sender As Object, e As PaintEventArgs)
         ' When the goal is not reached, only the white background shows.
         If Not _isReached Then Exit Sub
         Dim g = e.Graphics
         Using bold As New Font(Me.Font.FontFamily, 11, FontStyle.Bold)
             Dim checkWidth = g.MeasureString("✓", bold).Width
             Dim checkHeight = g.MeasureString("✓", bold).Height
-            Dim x = (picResult.Width - checkWidth) / 2
-            Dim y = (picResult.Height - checkHeight) / 2
+            Dim x = (pnlResult.Width - checkWidth) / 2
+            Dim y = (pnlResult.Height - checkHeight) / 2
             g.DrawString("✓", bold, System.Drawing.Brushes.DarkGreen, x, y)
         End Using
     End Sub

@@ -97,7 +97,7 @@ Partial Public Class StatisticsTrackerControl
         ' Reconciles the saved order with the current field definitions: unknown saved keys are
         ' dropped and keys missing from the save are appended in FieldDefs order. For example,
         ' saved "b,x,a" with keys a,b,c gives b,a,c.
-        Dim allKeys = HtmlStatsWriter.FieldDefs.Select(Function(f) f.Item1).ToList()
+        Dim allKeys = HtmlStatsWriter.FieldDefs.Select(Function(f) f.key).ToList()
         Dim savedOrder = My.Settings.StatsFieldOrder.Split({","c}, StringSplitOptions.RemoveEmptyEntries).ToList()
         _fieldOrder = savedOrder.Where(Function(k) allKeys.Contains(k)).ToList()
         For Each k In allKeys
@@ -166,7 +166,7 @@ Partial Public Class StatisticsTrackerControl
         Const colWidth As Integer = 270
         Const rowHeight As Integer = 28
 
-        Dim fieldDefDict = HtmlStatsWriter.FieldDefs.ToDictionary(Function(f) f.Item1)
+        Dim fieldDefDict = HtmlStatsWriter.FieldDefs.ToDictionary(Function(f) f.key)
 
         For i As Integer = 0 To total - 1
             Dim key As String = _fieldOrder(i)
@@ -204,7 +204,7 @@ Partial Public Class StatisticsTrackerControl
             lblName.AutoSize = False
             lblName.Location = New Point(x0 + 74, y0 + 3)
             lblName.Size = New Size(130, 18)
-            lblName.Text = If(fieldDefDict.ContainsKey(key), fieldDefDict(key).Item2, key)
+            lblName.Text = If(fieldDefDict.ContainsKey(key), fieldDefDict(key).label, key)
 
             Dim lblVal As New Label()
             lblVal.AutoSize = False
@@ -334,10 +334,9 @@ Partial Public Class StatisticsTrackerControl
             .KillBonus = If(CInt(numKillBonus.Value) >= 1, CInt(numKillBonus.Value), 1)
         }
         If cfg.SquadMode Then
-            Dim names As String = txtSquadMembers.Text
             ' CRLF is listed before CR and LF so a Windows line break splits once. Blank lines are
             ' dropped, but names are not trimmed.
-            cfg.SquadMembers = New List(Of String)(names.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries))
+            cfg.SquadMembers = New List(Of String)(txtSquadMembers.Text.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries))
         End If
         Return cfg
     End Function
@@ -426,8 +425,8 @@ Partial Public Class StatisticsTrackerControl
         Dim dto = ObsStatsDto.FromSessionStats(stats)
 
         For Each fd In HtmlStatsWriter.FieldDefs
-            If _valueLabels.ContainsKey(fd.Item1) Then
-                _valueLabels(fd.Item1).Text = fd.Item3.Invoke(dto)
+            If _valueLabels.ContainsKey(fd.key) Then
+                _valueLabels(fd.key).Text = fd.getValue.Invoke(dto)
             End If
         Next
 
@@ -474,8 +473,7 @@ Partial Public Class StatisticsTrackerControl
     End Sub
 
     Private Function GetSquadMemberOrder() As IReadOnlyList(Of String)
-        Dim raw As String = txtSquadMembers.Text
-        Return raw.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).ToList()
+        Return txtSquadMembers.Text.Split(New String() {vbCrLf, vbCr, vbLf}, StringSplitOptions.RemoveEmptyEntries).ToList()
     End Function
 
     Private Sub PushStatsToOutput(stats As BattleSessionStats, squadStats As IReadOnlyDictionary(Of String, SquadPlayerStats))

@@ -8,7 +8,7 @@ Namespace Controls
 '''
 ''' Each scored round updates the round log, the score display and the HTML widget;
 ''' in OBS output mode the score is also pushed to OBS in the background.
-''' btnStop_Click calls processor.Stop() and then DetachProcessor().
+''' BtnStop_Click calls processor.Stop() and then DetachProcessor().
 ''' </summary>
 Public Class VersusControl
     Inherits UserControl
@@ -222,7 +222,7 @@ Public Class VersusControl
     Private Function BuildCurrentConfig() As VersusConfig
         Dim cfg As New VersusConfig With {
             .WotInstallPath = _wotInstallPath,
-            .Mode = CType(If(rbMode1v1.Checked, 0, 1), VersusMode),
+            .Mode = If(rbMode1v1.Checked, VersusMode.PlayerVsPlayer, VersusMode.TeamVsTeam),
             .BestOfN = CInt(nudBestOf.Value),
             .UsePoints = chkUsePoints.Checked,
             .KillMultiplier = CDbl(nudKillMult.Value),
@@ -232,11 +232,11 @@ Public Class VersusControl
             .FontFamily = If(cmbFontFamily.SelectedItem IsNot Nothing, cmbFontFamily.SelectedItem.ToString(), ""),
             .FontSize = If(cmbFontSize.SelectedItem IsNot Nothing, CInt(cmbFontSize.SelectedItem), 0)
         }
-        For Each it In lstSideA.Items
-            cfg.SideAPlayers.Add(it.ToString())
+        For Each player In lstSideA.Items
+            cfg.SideAPlayers.Add(player.ToString())
         Next
-        For Each it2 In lstSideB.Items
-            cfg.SideBPlayers.Add(it2.ToString())
+        For Each player In lstSideB.Items
+            cfg.SideBPlayers.Add(player.ToString())
         Next
         cfg.Rules.AddRange(_rules)
         Return cfg
@@ -448,9 +448,8 @@ Public Class VersusControl
     End Sub
 
     Private Sub OnOutputModeChanged(sender As Object, e As EventArgs)
-        ' This relies on TrackerOutputMode having Obs = 0 and HtmlWidget = 1. Both radio buttons
-        ' raise this event, and each call yields the same result.
-        _outputMode = CType(If(rbOutputObs.Checked, 0, 1), TrackerOutputMode)
+        ' Both radio buttons raise this event, and each call yields the same result.
+        _outputMode = If(rbOutputObs.Checked, TrackerOutputMode.Obs, TrackerOutputMode.HtmlWidget)
     End Sub
 
     ' ── Start / Stop ──────────────────────────────────────────────────────────
@@ -566,7 +565,7 @@ Public Class VersusControl
         ' Widget: update with current score and all rounds
         WriteWidget(result.SideAWins, result.SideBWins, _roundLog.AsReadOnly())
 
-        ' OBS: if OutputMode==0 and OBS connected, update browser source
+        ' OBS: in OBS output mode and when connected, update browser source
         If _outputMode = TrackerOutputMode.Obs AndAlso _obs IsNot Nothing AndAlso _obs.IsConnected Then
             ' The DTO is built here on the UI thread because BuildDto reads control values. Only
             ' the finished object is handed to the background push, and that push is not awaited.
@@ -632,12 +631,10 @@ Public Class VersusControl
         Dim modeStr As String = If(rbMode1v1.Checked, "1v1", "Team")
         Dim fontFam As String = If(cmbFontFamily.SelectedItem IsNot Nothing, cmbFontFamily.SelectedItem.ToString(), "")
         Dim fontSz As Integer = If(cmbFontSize.SelectedItem IsNot Nothing, CInt(cmbFontSize.SelectedItem), 0)
-        ' The round history reaches the widget file in both output modes.
-        Dim roundsList As IReadOnlyList(Of VersusRoundResult) = rounds
         VersusHtmlWriter.Write(
             txtSideAName.Text, txtSideBName.Text,
             sideAWins, sideBWins,
-            CInt(nudBestOf.Value), modeStr, roundsList,
+            CInt(nudBestOf.Value), modeStr, rounds,
             _widgetFullPath, fontFam, fontSz,
             My.Resources.Strings.Versus_Decider,
             My.Resources.Strings.Versus_MatchPoint)

@@ -59,7 +59,6 @@ Namespace My
         ''' </summary>
         Private Shared Function HasConsented() As Boolean
             Dim consented = Settings.ConsentedVersion
-            Dim current = My.Application.Info.Version.ToString()
             If String.IsNullOrEmpty(consented) Then Return False
             Try
                 Dim cv As New Version(consented)
