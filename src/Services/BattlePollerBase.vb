@@ -224,11 +224,11 @@ Namespace Services
                 Return Nothing
             End If
 
-            Dim newestFile As String = Nothing
+            Dim earliestFile As String = Nothing
             ' Starts at MaxValue because the loop looks for the earliest unprocessed battle.
             ' Battles at 12:00 and 12:05 are handled in that order, with ties broken by ordinal
             ' name.
-            Dim newestTime As DateTime = DateTime.MaxValue
+            Dim earliestTime As DateTime = DateTime.MaxValue
 
             For Each fullPath In System.IO.Directory.EnumerateFiles(battleStatsDir, "*.json")
                 Dim name = System.IO.Path.GetFileName(fullPath)
@@ -252,15 +252,15 @@ Namespace Services
                 ' Minute-only names parse to the start of the minute. A battle in the same minute
                 ' as Start, for example "_1200" against a start at 12:00:30, is excluded.
                 If fileTime <= _startTime Then Continue For
-                If fileTime < newestTime OrElse
-                   (fileTime = newestTime AndAlso
-                    String.CompareOrdinal(name, newestFile) < 0) Then
-                    newestTime = fileTime
-                    newestFile = name
+                If fileTime < earliestTime OrElse
+                   (fileTime = earliestTime AndAlso
+                    String.CompareOrdinal(name, earliestFile) < 0) Then
+                    earliestTime = fileTime
+                    earliestFile = name
                 End If
             Next
 
-            Return newestFile
+            Return earliestFile
         End Function
 
         ''' <summary>

@@ -173,7 +173,7 @@ Public Class BattleStatsJsonReader
         ' tracked by their players key.
         Dim squadSet As New HashSet(Of String)(squadMembers, StringComparer.OrdinalIgnoreCase)
         Dim squadDbids As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
-        Dim winnerTeam As Integer = 0
+        Dim squadTeam As Integer = 0
 
         Dim players As JObject = TryCast(result("players"), JObject)
         If players IsNot Nothing Then
@@ -214,7 +214,7 @@ Public Class BattleStatsJsonReader
                     data.CreditsAfterShellCosts += veh.AfterShell ' Суммируем заработанные кредиты за вычетом расходов
                     ' Holds the team of the last matched vehicle with a nonzero team. It is
                     ' compared with common.winnerTeam below.
-                    If pd.Team <> 0 Then winnerTeam = pd.Team
+                    If pd.Team <> 0 Then squadTeam = pd.Team
                     ' Per-player values are assigned, not added, except credits. A player with
                     ' several vehicle entries keeps only the last one's battle figures here, while
                     ' the squad totals include all of them. Credits add up like the totals, so the
@@ -258,15 +258,15 @@ Public Class BattleStatsJsonReader
                 End If
             Next
             If matchDbid IsNot Nothing AndAlso data.Detailed.ContainsKey(matchDbid) Then
-                Dim pd2 As BattlePlayerData = data.Detailed(matchDbid)
-                Dim personalCredits As Integer = pd2.Credits
-                Dim personalAfterShell As Integer = pd2.CreditsAfterShellCosts
-                pd2.Credits = matchCredits
-                pd2.CreditsAfterShellCosts = matchAfterShell
+                Dim memberData As BattlePlayerData = data.Detailed(matchDbid)
+                Dim vehicleCredits As Integer = memberData.Credits
+                Dim vehicleAfterShell As Integer = memberData.CreditsAfterShellCosts
+                memberData.Credits = matchCredits
+                memberData.CreditsAfterShellCosts = matchAfterShell
                 ' Swaps that player's share of the squad total. A total of 50000 with 20000 from
                 ' vehicles and 35000 from personal becomes 50000 - 20000 + 35000 = 65000.
-                data.Credits = data.Credits - personalCredits + matchCredits
-                data.CreditsAfterShellCosts = data.CreditsAfterShellCosts - personalAfterShell + matchAfterShell
+                data.Credits = data.Credits - vehicleCredits + matchCredits
+                data.CreditsAfterShellCosts = data.CreditsAfterShellCosts - vehicleAfterShell + matchAfterShell
             End If
         End If
 
@@ -275,7 +275,7 @@ Public Class BattleStatsJsonReader
             Dim commonWinner As Integer = CInt(If(common("winnerTeam"), 0))
             data.WinnerTeam = commonWinner
             ' A team of 0 never counts as a win. Without a common section, Win keeps its default.
-            data.Win = If(winnerTeam <> 0 AndAlso winnerTeam = commonWinner, 1, 0)
+            data.Win = If(squadTeam <> 0 AndAlso squadTeam = commonWinner, 1, 0)
         End If
 
         Return data

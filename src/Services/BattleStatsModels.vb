@@ -146,7 +146,7 @@ Namespace Services
         ''' <summary>
         ''' Contains detailed per-player breakdown if in squad mode.
         ''' In solo mode, this will be empty.
-        ''' Keys are player names, values are their stats.
+        ''' Keys are the players' account ids, values are their stats.
         ''' </summary>
         Public Property Detailed As New Dictionary(Of String, BattlePlayerData)
     End Class

@@ -85,13 +85,13 @@ Public Class BattleStatsReplayReader
                                 End If
                         End Select
 
-                        If Not dataObj Is Nothing Then
+                        If dataObj IsNot Nothing Then
                             ' Only these four keys are copied. Absent keys stay absent rather than
                             ' becoming null.
                             Dim keysToExtract As String() = {"personal", "players", "vehicles", "common"}
                             For Each key In keysToExtract
                                 Dim val = dataObj.Item(key)
-                                If Not val Is Nothing Then extractedObj(key) = val
+                                If val IsNot Nothing Then extractedObj(key) = val
                             Next
                         End If
 
@@ -180,9 +180,9 @@ Public Class BattleStatsReplayReader
             For Each obj As JObject In rawReplayData.ExtraData
                 If obj Is Nothing Then Continue For
 
-                If Not obj("players") Is Nothing Then hasPlayers = True
-                If Not obj("vehicles") Is Nothing Then hasVehicles = True
-                If Not obj("common") Is Nothing Then hasCommon = True
+                If obj("players") IsNot Nothing Then hasPlayers = True
+                If obj("vehicles") IsNot Nothing Then hasVehicles = True
+                If obj("common") IsNot Nothing Then hasCommon = True
             Next
 
             ' All three keys must appear somewhere across the blocks.
@@ -199,7 +199,7 @@ Public Class BattleStatsReplayReader
 
         ' The map falls back to "Unknown" when mapDisplayName is absent.
         Dim tankName As String = GetTankName(replayData.EngineData)
-        Dim mapName As String = CStr(If(replayData.EngineData("mapDisplayName"), CType("Unknown", JToken)))
+        Dim mapName As String = CStr(If(replayData.EngineData("mapDisplayName"), "Unknown"))
 
         For Each obj As JObject In replayData.ExtraData
             If obj Is Nothing Then Continue For
@@ -208,7 +208,7 @@ Public Class BattleStatsReplayReader
             If commonInfo Is Nothing Then Continue For
 
             ' A missing winnerTeam reads as 0, which matches only a team value of 0.
-            Dim winningTeam As Integer = CInt(If(commonInfo("winnerTeam"), CType(0, JToken)))
+            Dim winningTeam As Integer = CInt(If(commonInfo("winnerTeam"), 0))
             Dim personalInfo = TryCast(obj("personal"), JObject)
             If personalInfo Is Nothing Then Continue For
 
@@ -253,15 +253,15 @@ Public Class BattleStatsReplayReader
     Public Function ExtractSquadStats(squadMembers As IEnumerable(Of String)) As BattleData
         Dim replayData As ReplayInfo = GetReplayData()
 
-        Dim mapName As String = CStr(If(replayData.EngineData("mapDisplayName"), CType("Unknown", JToken)))
+        Dim mapName As String = CStr(If(replayData.EngineData("mapDisplayName"), "Unknown"))
         Dim vehiclesInfo = TryCast(replayData.EngineData("vehicles"), JObject)
 
         Dim squadStats As New BattleData With {.Map = mapName}
         ' A Nothing squadMembers makes this HashSet constructor throw ArgumentNullException.
         Dim squadSet As New HashSet(Of String)(squadMembers, StringComparer.OrdinalIgnoreCase)
-        Dim squadSessionIds As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
+        Dim squadDbids As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase)
 
-        Dim winningTeam As Integer = 0
+        Dim squadTeam As Integer = 0
 
         For Each obj As JObject In replayData.ExtraData
             If obj Is Nothing Then Continue For
@@ -271,11 +271,11 @@ Public Class BattleStatsReplayReader
                 For Each prop As KeyValuePair(Of String, JToken) In playersInfo
                     Dim playerObj = TryCast(prop.Value, JObject)
                     If playerObj IsNot Nothing Then
-                        Dim realName As String = CStr(If(playerObj("realName"), CType("", JToken)))
+                        Dim realName As String = CStr(If(playerObj("realName"), ""))
                         If squadSet.Contains(realName) Then
                             ' Players are scanned before vehicles and personal in the same block,
                             ' so the IDs exist before they are looked up.
-                            squadSessionIds.Add(prop.Key)
+                            squadDbids.Add(prop.Key)
 
                             ' A repeated key overwrites the earlier entry with the same name.
                             squadStats.Detailed(prop.Key) = New BattlePlayerData With {
@@ -295,9 +295,9 @@ Public Class BattleStatsReplayReader
                         For Each vehicleItem As JToken In vehiclesArr
                             Dim vehicleObj = TryCast(vehicleItem, JObject)
                             If vehicleObj IsNot Nothing Then
-                                Dim sessionId As String = CStr(If(vehicleObj("accountDBID"), CType("", JToken)))
+                                Dim dbid As String = CStr(If(vehicleObj("accountDBID"), ""))
 
-                                If squadSessionIds.Contains(sessionId) Then
+                                If squadDbids.Contains(dbid) Then
                                     Dim stats = ExtractPlayerStats(vehicleObj)
 
                                     squadStats.DamageDealt += stats.DamageDealt
@@ -311,12 +311,12 @@ Public Class BattleStatsReplayReader
 
                                     ' The win check uses the last matched member's team. It stays
                                     ' 0 when no member matched.
-                                    winningTeam = stats.Team
+                                    squadTeam = stats.Team
 
                                     ' Only members found under players get per-player detail.
                                     ' Totals above still include every matched vehicle.
-                                    If squadStats.Detailed.ContainsKey(sessionId) Then
-                                        With squadStats.Detailed(sessionId)
+                                    If squadStats.Detailed.ContainsKey(dbid) Then
+                                        With squadStats.Detailed(dbid)
                                             .DamageDealt = stats.DamageDealt
                                             .AssistedDamage = stats.AssistedDamage
                                             .AssistedRadio = stats.AssistedRadio
@@ -343,7 +343,7 @@ Public Class BattleStatsReplayReader
                 For Each prop As KeyValuePair(Of String, JToken) In personalInfoData
                     If String.Equals(prop.Key, "avatar", StringComparison.OrdinalIgnoreCase) Then Continue For
 
-                    If squadSessionIds.Contains(prop.Key) Then
+                    If squadDbids.Contains(prop.Key) Then
                         Dim playerObj = TryCast(prop.Value, JObject)
                         If playerObj IsNot Nothing Then
                             Dim credits As (Integer, Integer) = ExtractAvatarCredits(playerObj)
@@ -362,10 +362,10 @@ Public Class BattleStatsReplayReader
 
             Dim commonInfo = TryCast(obj("common"), JObject)
             If commonInfo IsNot Nothing Then
-                Dim commonWinningTeam As Integer = CInt(If(commonInfo("winnerTeam"), CType(0, JToken)))
+                Dim commonWinningTeam As Integer = CInt(If(commonInfo("winnerTeam"), 0))
                 ' Win is 1 only when a member matched and their team equals winnerTeam. Without
                 ' common, Win keeps its initial value.
-                squadStats.Win = If(winningTeam <> 0 AndAlso winningTeam = commonWinningTeam, 1, 0)
+                squadStats.Win = If(squadTeam <> 0 AndAlso squadTeam = commonWinningTeam, 1, 0)
             End If
         Next
 
@@ -377,18 +377,18 @@ Public Class BattleStatsReplayReader
     ''' track 120 + stun 0 = 420. CInt throws on values that cannot convert to Integer.
     ''' </summary>
     Private Shared Function ExtractPlayerStats(stats As JObject) As BattlePlayerData
-        Dim radio As Integer = CInt(If(stats("damageAssistedRadio"), CType(0, JToken)))
-        Dim track As Integer = CInt(If(stats("damageAssistedTrack"), CType(0, JToken)))
-        Dim stun As Integer = CInt(If(stats("damageAssistedStun"), CType(0, JToken)))
+        Dim radio As Integer = CInt(If(stats("damageAssistedRadio"), 0))
+        Dim track As Integer = CInt(If(stats("damageAssistedTrack"), 0))
+        Dim stun As Integer = CInt(If(stats("damageAssistedStun"), 0))
 
         Return New BattlePlayerData With {
-            .DamageDealt = CInt(If(stats("damageDealt"), CType(0, JToken))),
+            .DamageDealt = CInt(If(stats("damageDealt"), 0)),
             .AssistedDamage = radio + track + stun,
             .AssistedRadio = radio,
             .AssistedTrack = track,
             .AssistedStun = stun,
-            .Kills = CInt(If(stats("kills"), CType(0, JToken))),
-            .Team = CInt(If(stats("team"), CType(0, JToken)))
+            .Kills = CInt(If(stats("kills"), 0)),
+            .Team = CInt(If(stats("team"), 0))
         }
     End Function
 
@@ -400,8 +400,8 @@ Public Class BattleStatsReplayReader
         Dim avatarPersonalData As JObject = TryCast(personalData("avatar"), JObject)
         If avatarPersonalData Is Nothing Then Return (0, 0)
 
-        Return (CInt(If(avatarPersonalData("credits"), CType(0, JToken))),
-                CInt(If(avatarPersonalData("creditsAfterShellCosts"), CType(0, JToken))))
+        Return (CInt(If(avatarPersonalData("credits"), 0)),
+                CInt(If(avatarPersonalData("creditsAfterShellCosts"), 0)))
     End Function
 
     ''' <summary>
@@ -410,7 +410,7 @@ Public Class BattleStatsReplayReader
     ''' missing value gives "Unknown".
     ''' </summary>
     Private Shared Function GetTankName(engineData As JToken) As String
-        Dim playerVehicle As String = CStr(If(engineData("playerVehicle"), CType("Unknown", JToken)))
+        Dim playerVehicle As String = CStr(If(engineData("playerVehicle"), "Unknown"))
         Dim underscoreIndex As Integer = playerVehicle.IndexOf("_"c)
         If underscoreIndex >= 0 Then Return playerVehicle.Substring(underscoreIndex + 1).Replace("_", " ")
 
@@ -423,7 +423,7 @@ Public Class BattleStatsReplayReader
         Dim vehicleObj As JObject = TryCast(vehiclesInfo(vehicleId), JObject)
         If vehicleObj Is Nothing Then Return "Unknown"
 
-        Dim vehicleType As String = CStr(If(vehicleObj("vehicleType"), CType("Unknown", JToken)))
+        Dim vehicleType As String = CStr(If(vehicleObj("vehicleType"), "Unknown"))
         ' Covers both a missing field and a literal "Unknown", so neither passes through the name
         ' trimming.
         If vehicleType = "Unknown" Then Return "Unknown"

@@ -61,14 +61,14 @@ Public Class ChatCommandProcessor
         If sound Is Nothing Then Return
         Try
             Dim result = Await WotService.SpendChatXpAsync(channelId, sound.Cost)
-            If result.Item1 Then
+            If result.Success Then
                 ' The cooldown starts only after a successful spend, so a request refused for lack
                 ' of XP can be retried at once.
                 SetRateLimit(channelId)
                 RaiseEvent SoundRequested(sound.FilePath)
-                RaiseEvent ChatReplyRequested($"@{displayName} playing: {sound.DisplayName} ({sound.Cost} XP spent — {result.Item2} remaining)")
+                RaiseEvent ChatReplyRequested($"@{displayName} playing: {sound.DisplayName} ({sound.Cost} XP spent — {result.NewBalance} remaining)")
             Else
-                RaiseEvent ChatReplyRequested($"@{displayName} not enough XP ({result.Item2} available, {sound.Cost} needed)")
+                RaiseEvent ChatReplyRequested($"@{displayName} not enough XP ({result.NewBalance} available, {sound.Cost} needed)")
             End If
         Catch
         End Try

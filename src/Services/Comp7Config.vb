@@ -1,5 +1,3 @@
-Imports System.Text.Json
-Imports System.Text.Json.Serialization
 Imports Newtonsoft.Json.Linq
 
 Namespace Services

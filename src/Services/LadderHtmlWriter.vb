@@ -1,5 +1,3 @@
-Imports WotStreamPlus.Services
-
 Namespace Services
 
 ''' <summary>

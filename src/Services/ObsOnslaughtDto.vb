@@ -28,12 +28,12 @@ Namespace Services
                 Return dto
             End If
 
-            Dim DivisionList As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"Iron", "Bronze", "Silver", "Gold"}
+            Dim ranksWithDivision As New HashSet(Of String)(StringComparer.OrdinalIgnoreCase) From {"Iron", "Bronze", "Silver", "Gold"}
             dto.Points = rating.Points.ToString(CultureInfo.InvariantCulture)
             dto.Rank = rating.RankName.ToLowerInvariant
             ' Only Iron through Gold (case-insensitive) carry a division. Other ranks get an empty
             ' Division.
-            dto.Division = If(DivisionList.Contains(rating.RankName), rating.DivisionName.ToLower, String.Empty)
+            dto.Division = If(ranksWithDivision.Contains(rating.RankName), rating.DivisionName.ToLower, String.Empty)
 
             ' Boost 25 gives "+25", -10 gives "-10", and 0 gives an empty string.
             dto.Session = If(boost = 0, String.Empty, String.Format(CultureInfo.InvariantCulture, "{0}{1}", If(boost < 0, String.Empty, "+"), boost))

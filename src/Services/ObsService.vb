@@ -235,7 +235,7 @@ Namespace Services
             ' rpcVersion 1 is the version this client asks to use. An eventSubscriptions value of
             ' 0 requests no events, so non-response frames reaching the loop are only logged.
             Dim identify = New JObject(
-                New JProperty("op", 1),
+                New JProperty("op", CInt(ObsOp.Identify)),
                 New JProperty("d", New JObject(
                     New JProperty("rpcVersion", 1),
                     New JProperty("authentication", authString),
@@ -301,7 +301,7 @@ Namespace Services
         End Function
 
         '-------------------------------------------------------------------------------------------
-        ' Make sure the two OBS text sources used for overlay output exist on the current scene.
+        ' Make sure the OBS text sources used for overlay output exist on the current scene.
         Public Async Function EnsureStatsSourcesAsync() As Task
             If Not _connected Then
                 DbgLog("EnsureStatsSourcesAsync skipped – not connected")
@@ -414,12 +414,12 @@ Namespace Services
             Try
                 Dim sceneName = Await GetCurrentSceneAsync()
                 Dim existing = Await GetInputNamesAsync()
-                If Not existing.Contains("WotStream_Onslaught") Then
-                    DbgLog($"Source '{"WotStream_Onslaught"}' not found → creating on scene '{sceneName}'")
+                If Not existing.Contains(ObsOnslaughtDto.SourceName) Then
+                    DbgLog($"Source '{ObsOnslaughtDto.SourceName}' not found → creating on scene '{sceneName}'")
                     ' Width and height are the browser source's page size in pixels.
-                    Await CreateBrowserSourceAsync(sceneName, "WotStream_Onslaught", widgetUrl, 420, 320)
+                    Await CreateBrowserSourceAsync(sceneName, ObsOnslaughtDto.SourceName, widgetUrl, 420, 320)
                 Else
-                    DbgLog($"Source '{"WotStream_Onslaught"}' already exists, skipping")
+                    DbgLog($"Source '{ObsOnslaughtDto.SourceName}' already exists, skipping")
                 End If
                 _onslaughtSourceEnsured = True
             Catch ce As OperationCanceledException
@@ -439,10 +439,10 @@ Namespace Services
                 Dim sceneName = Await GetCurrentSceneAsync()
                 Dim existing = Await GetInputNamesAsync()
                 If Not existing.Contains("WotStream_Ladder") Then
-                    DbgLog($"Source '{"WotStream_Ladder"}' not found → creating on scene '{sceneName}'")
+                    DbgLog($"Source 'WotStream_Ladder' not found → creating on scene '{sceneName}'")
                     Await CreateBrowserSourceAsync(sceneName, "WotStream_Ladder", widgetUrl, 360, 480)
                 Else
-                    DbgLog($"Source '{"WotStream_Ladder"}' already exists, skipping")
+                    DbgLog($"Source 'WotStream_Ladder' already exists, skipping")
                 End If
                 _ladderSourceEnsured = True
             Catch ce As OperationCanceledException
@@ -463,11 +463,11 @@ Namespace Services
             Try
                 Dim sceneName = Await GetCurrentSceneAsync()
                 Dim existing = Await GetInputNamesAsync()
-                If Not existing.Contains("WotStream_Versus") Then
-                    DbgLog($"Source '{"WotStream_Versus"}' not found → creating on scene '{sceneName}'")
-                    Await CreateBrowserSourceAsync(sceneName, "WotStream_Versus", widgetUrl, 420, 280)
+                If Not existing.Contains(VersusObsDto.SourceName) Then
+                    DbgLog($"Source '{VersusObsDto.SourceName}' not found → creating on scene '{sceneName}'")
+                    Await CreateBrowserSourceAsync(sceneName, VersusObsDto.SourceName, widgetUrl, 420, 280)
                 Else
-                    DbgLog($"Source '{"WotStream_Versus"}' already exists, skipping")
+                    DbgLog($"Source '{VersusObsDto.SourceName}' already exists, skipping")
                 End If
                 _versusSourceEnsured = True
             Catch ce As OperationCanceledException
@@ -524,7 +524,7 @@ Namespace Services
                 ' Sounds play only through a media source that already exists. This method never
                 ' creates it.
                 If Not existing.Contains("WotStream_Sounds") Then
-                    DbgLog($"PlaySoundAsync: '{"WotStream_Sounds"}' source not found in OBS")
+                    DbgLog($"PlaySoundAsync: 'WotStream_Sounds' source not found in OBS")
                     Return False
                 End If
                 ' Set file — overlay:true preserves existing settings
@@ -566,10 +566,10 @@ Namespace Services
                 Dim sceneName = Await GetCurrentSceneAsync()
                 Dim existing = Await GetInputNamesAsync()
                 If Not existing.Contains("WotStream_YouTube") Then
-                    DbgLog($"Source '{"WotStream_YouTube"}' not found → creating on scene '{sceneName}'")
+                    DbgLog($"Source 'WotStream_YouTube' not found → creating on scene '{sceneName}'")
                     Await CreateBrowserSourceAsync(sceneName, "WotStream_YouTube", widgetUrl, 360, 120)
                 Else
-                    DbgLog($"Source '{"WotStream_YouTube"}' already exists, skipping")
+                    DbgLog($"Source 'WotStream_YouTube' already exists, skipping")
                 End If
                 _youTubeSourceEnsured = True
             Catch ce As OperationCanceledException
@@ -758,15 +758,14 @@ Namespace Services
         '---------------------------------------------------------------------------------------------
         ' Sends an OBS WebSocket op:6 Request and returns all the JSON data from the response.
         Private Async Function SendRequestAsync(ByVal requestType As String, Optional ByVal requestData As JObject = Nothing) As Task(Of JObject)
-            Dim newId = Guid.NewGuid()
-            Dim reqId As String = newId.ToString("N") ' 32-character hex (no hyphens)
+            Dim reqId As String = Guid.NewGuid().ToString("N") ' 32-character hex (no hyphens)
             Dim tcs As New TaskCompletionSource(Of JObject)()
             ' The waiter is registered before the request is sent, so a response that arrives
             ' before SendRawAsync returns still finds its entry.
             _pending(reqId) = tcs
 
             Dim msgStr = New JObject(
-                New JProperty("op", 6),
+                New JProperty("op", CInt(ObsOp.Request)),
                 New JProperty("d", New JObject(
                     New JProperty("requestType", requestType),
                     New JProperty("requestId", reqId),

@@ -40,7 +40,7 @@ Public Class OnslaughtJsonReader
             Dim root = ReadJson()
             ' A missing bonus_type becomes -1, which never matches. A non-numeric value throws and
             ' is caught as False.
-            Dim bType As Integer = CInt(If(root("bonus_type"), CType(-1, JToken)))
+            Dim bType As Integer = CInt(If(root("bonus_type"), -1))
             ' These are the same two values IsStatsValid accepts. Keep both lists in sync.
             Return bType = 43 OrElse bType = 47
         Catch
@@ -56,7 +56,7 @@ Public Class OnslaughtJsonReader
     Public Function IsStatsValid() As Boolean
         Try
             Dim root = ReadJson()
-            Dim bType As Integer = CInt(If(root("bonus_type"), CType(-1, JToken)))
+            Dim bType As Integer = CInt(If(root("bonus_type"), -1))
             Select Case bType
                 Case 43, 47
                     Dim result = TryCast(root("result"), JObject)

@@ -64,7 +64,7 @@ Public Class StairsProcessor
     ' Lifecycle
     ' -----------------------------------------------------------------------
 
-    Public Overrides Sub [Start]()
+    Public Overrides Sub Start()
         ' Reset state
         _stack.Clear()
         ' Retry counters live on the shared stair objects, so a restart has to clear them together
@@ -72,7 +72,7 @@ Public Class StairsProcessor
         For Each s In _stairs
             s.RetriesUsed = 0
         Next
-        MyBase.[Start]()
+        MyBase.Start()
         ' Sends listeners the starting position: the stair at index 0, with no stairs passed.
         RaiseStateChanged()
     End Sub

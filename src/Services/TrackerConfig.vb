@@ -1,5 +1,3 @@
-Imports System.Text.Json
-
 Namespace Services
 
 ''' <summary>

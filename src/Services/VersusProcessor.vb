@@ -1,5 +1,3 @@
-Imports WotStreamPlus.Services
-
 Namespace Services
 
 ''' <summary>
@@ -190,15 +188,15 @@ Public Class VersusProcessor
 
         ' The reported scores always come from the first rule, even when a later rule breaks the
         ' tie.
-        Dim monitorScores = False
+        Dim scoresSet = False
         For Each rule In rules
             Dim a = SumRule(sideA, rule, _versusConfig)
             Dim b = SumRule(sideB, rule, _versusConfig)
 
-            If Not monitorScores Then
+            If Not scoresSet Then
                 scoreA = a
                 scoreB = b
-                monitorScores = True
+                scoresSet = True
             End If
 
             ' Rules act as tie-breakers in list order, and the first with unequal totals decides.

@@ -119,8 +119,8 @@ Public Module WotIconUpdater
             OrderBy(Function(s)
                         Dim v As Integer
                         If OrdinalRank.TryGetValue(s, v) Then Return v
-                        Dim groupNarised As Integer
-                        If Integer.TryParse(s, groupNarised) Then Return groupNarised + 100
+                        Dim seasonNumber As Integer
+                        If Integer.TryParse(s, seasonNumber) Then Return seasonNumber + 100
                         Return 999
                     End Function).
             Last()
