@@ -140,21 +140,7 @@ Namespace Services
                 Dim battleStats As BattleData
 
                 If Not reader.IsStatsValid(_config.SquadMode) Then
-                    If String.Equals(_retryFile, newFile, StringComparison.OrdinalIgnoreCase) Then
-                        _retriesMade += 1
-                        If _retriesMade >= _config.MaxRetries Then
-                            RaiseLog($"Exceeded retries for {newFile}; skipping")
-                            _retryFile = Nothing
-                            _retriesMade = 0
-                            _trackedFiles.Add(newFile)
-                        End If
-                        Return
-                    End If
-                    ' On the first failed read, remember the file. Discovery returns it ahead of
-                    ' any other file until it validates or runs out of retries.
-                    _retryFile = newFile
-                    _retriesMade = 0
-                    RaiseLog($"Battle stats {newFile} missing data, scheduling retry")
+                    If CountFailedRead(newFile) Then RaiseLog($"Battle stats {newFile} missing data, scheduling retry")
                     Return
                 End If
 
@@ -195,22 +181,31 @@ Namespace Services
                 RaiseError($"Failed to process battle stats {newFile}: {ex.Message}")
                 ' A file that throws before it is marked as tracked, for example a pending retry
                 ' file that was removed, counts as a failed read: it is retried, then skipped.
-                If Not _trackedFiles.Contains(newFile) Then
-                    If String.Equals(_retryFile, newFile, StringComparison.OrdinalIgnoreCase) Then
-                        _retriesMade += 1
-                        If _retriesMade >= _config.MaxRetries Then
-                            RaiseLog($"Exceeded retries for {newFile}; skipping")
-                            _retryFile = Nothing
-                            _retriesMade = 0
-                            _trackedFiles.Add(newFile)
-                        End If
-                    Else
-                        _retryFile = newFile
-                        _retriesMade = 0
-                    End If
-                End If
+                If Not _trackedFiles.Contains(newFile) Then CountFailedRead(newFile)
             End Try
         End Sub
+
+        ''' <summary>
+        ''' Counts a failed read of the file. Returns True on its first failure; after MaxRetries
+        ''' more, the file is marked as tracked and so skipped.
+        ''' </summary>
+        Private Function CountFailedRead(newFile As String) As Boolean
+            If String.Equals(_retryFile, newFile, StringComparison.OrdinalIgnoreCase) Then
+                _retriesMade += 1
+                If _retriesMade >= _config.MaxRetries Then
+                    RaiseLog($"Exceeded retries for {newFile}; skipping")
+                    _retryFile = Nothing
+                    _retriesMade = 0
+                    _trackedFiles.Add(newFile)
+                End If
+                Return False
+            End If
+            ' On the first failed read, remember the file. Discovery returns it ahead of
+            ' any other file until it validates or runs out of retries.
+            _retryFile = newFile
+            _retriesMade = 0
+            Return True
+        End Function
 
         ' ── File discovery ─────────────────────────────────────────────────────
 

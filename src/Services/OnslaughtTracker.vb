@@ -157,21 +157,7 @@ Public Class OnslaughtTracker
             End If
 
             If Not reader.IsStatsValid() Then
-                ' The first failure only records the file. With MaxRetries 3 it is read four times
-                ' in all before being marked tracked and dropped.
-                If String.Equals(_state.RetryFile, newStatsFile, StringComparison.OrdinalIgnoreCase) Then
-                    _state.RetriesMade += 1
-                    If _state.RetriesMade >= _state.Config.MaxRetries Then
-                        RaiseLog("Exceeded retries for " & newStatsFile & "; skipping")
-                        _state.RetryFile = Nothing
-                        _state.RetriesMade = 0
-                        _state.TrackedFiles.Add(newStatsFile)
-                    End If
-                Else
-                    _state.RetryFile = newStatsFile
-                    _state.RetriesMade = 0
-                    RaiseLog("Stats " & newStatsFile & " missing data, will retry")
-                End If
+                If CountFailedRead(newStatsFile) Then RaiseLog("Stats " & newStatsFile & " missing data, will retry")
                 Return
             End If
 
@@ -233,22 +219,30 @@ Public Class OnslaughtTracker
                 "Failed to process stats {0}: {1}", newStatsFile, ex.Message))
             ' A file that throws before it is tracked, such as a pending retry file that was
             ' removed, counts as a failed read: it is retried, then skipped.
-            If Not _state.TrackedFiles.Contains(newStatsFile) Then
-                If String.Equals(_state.RetryFile, newStatsFile, StringComparison.OrdinalIgnoreCase) Then
-                    _state.RetriesMade += 1
-                    If _state.RetriesMade >= _state.Config.MaxRetries Then
-                        RaiseLog("Exceeded retries for " & newStatsFile & "; skipping")
-                        _state.RetryFile = Nothing
-                        _state.RetriesMade = 0
-                        _state.TrackedFiles.Add(newStatsFile)
-                    End If
-                Else
-                    _state.RetryFile = newStatsFile
-                    _state.RetriesMade = 0
-                End If
-            End If
+            If Not _state.TrackedFiles.Contains(newStatsFile) Then CountFailedRead(newStatsFile)
         End Try
     End Sub
+
+    ''' <summary>
+    ''' Counts a failed read of the file. The first failure only records it and returns True;
+    ''' with MaxRetries 3 the file is read four times in all before being marked tracked and
+    ''' dropped.
+    ''' </summary>
+    Private Function CountFailedRead(newStatsFile As String) As Boolean
+        If String.Equals(_state.RetryFile, newStatsFile, StringComparison.OrdinalIgnoreCase) Then
+            _state.RetriesMade += 1
+            If _state.RetriesMade >= _state.Config.MaxRetries Then
+                RaiseLog("Exceeded retries for " & newStatsFile & "; skipping")
+                _state.RetryFile = Nothing
+                _state.RetriesMade = 0
+                _state.TrackedFiles.Add(newStatsFile)
+            End If
+            Return False
+        End If
+        _state.RetryFile = newStatsFile
+        _state.RetriesMade = 0
+        Return True
+    End Function
 
     Private Function GetNewStatsFile() As String
         ' A file awaiting retry is returned before any scan, so no other file is read until it
